@@ -1,0 +1,45 @@
+' Stand-ins for the ComponentOne controls the parts name: each is the nearest WinForms control
+' with the few members the code calls.
+Namespace C1.Win.C1FlexGrid
+
+    ''' <summary>The grid of a Foxtable.Table.</summary>
+    Public Class C1FlexGrid
+        Inherits System.Windows.Forms.DataGridView
+        Public Table As Foxtable.Table
+        Public ReadOnly Styles As New CellStyleCollection
+    End Class
+
+    Public Class CellStyleCollection
+        Public ReadOnly EmptyArea As New CellStyle
+    End Class
+
+    Public Class CellStyle
+        Public BackColor As System.Drawing.Color
+    End Class
+End Namespace
+
+Namespace C1.Win.C1Command
+
+    Public Class C1DockingTab
+        Inherits System.Windows.Forms.TabControl
+    End Class
+
+    Public Class C1DockingTabPage
+        Inherits System.Windows.Forms.TabPage
+    End Class
+End Namespace
+
+Namespace C1.Win.C1Ribbon
+
+    ''' <summary>A button of the main window's status bar.</summary>
+    Public Class RibbonButton
+        Inherits System.Windows.Forms.ToolStripButton
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(text As String)
+            MyBase.New(text)
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,250 @@
+' Stand-in for the host program's document helpers: Excel workbooks through NPOI, and the pinyin
+' of a Chinese character from the Unihan readings that Debian's unicode-data ships.
+Imports ICSharpCode.SharpZipLib.BZip2
+Imports NPOI.SS.UserModel
+
+Namespace Foxtable.XLS
+
+    ''' <summary>A workbook read from an .xls or .xlsx file.</summary>
+    Public Class Book
+        Private ReadOnly _book As IWorkbook
+
+        Public Sub New(fileName As String)
+            Using s = IO.File.OpenRead(fileName)
+                _book = WorkbookFactory.Create(s)
+            End Using
+        End Sub
+
+        Public ReadOnly Property Sheets As SheetCollection
+            Get
+                Return New SheetCollection(_book)
+            End Get
+        End Property
+    End Class
+
+    Public Class SheetCollection
+        Private ReadOnly _book As IWorkbook
+
+        Public Sub New(book As IWorkbook)
+            _book = book
+        End Sub
+
+        Default Public ReadOnly Property Item(index As Object) As Sheet
+            Get
+                If TypeOf index Is String Then Return New Sheet(_book.GetSheet(CStr(index)))
+                Return New Sheet(_book.GetSheetAt(CInt(index)))
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _book.NumberOfSheets
+            End Get
+        End Property
+    End Class
+
+    Public Class Sheet
+        Private ReadOnly _sheet As ISheet
+
+        Public Sub New(sheet As ISheet)
+            _sheet = sheet
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return _sheet.SheetName
+            End Get
+        End Property
+
+        ''' <summary>The columns of the header row.</summary>
+        Public ReadOnly Property Cols As ColCollection
+            Get
+                Dim header = _sheet.GetRow(_sheet.FirstRowNum)
+                Return New ColCollection With {.Count = If(header Is Nothing, 0, CInt(header.LastCellNum))}
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(row As Integer, col As Integer) As Cell
+            Get
+                Dim r = _sheet.GetRow(row)
+                Return New Cell(If(r Is Nothing, Nothing, r.GetCell(col)))
+            End Get
+        End Property
+    End Class
+
+    Public Class ColCollection
+        Public Count As Integer
+    End Class
+
+    Public Class Cell
+        Private ReadOnly _cell As ICell
+
+        Public Sub New(cell As ICell)
+            _cell = cell
+        End Sub
+
+        Public ReadOnly Property Value As Object
+            Get
+                If _cell Is Nothing Then Return Nothing
+                Select Case _cell.CellType
+                    Case CellType.Numeric
+                        If DateUtil.IsCellDateFormatted(_cell) Then Return _cell.DateCellValue
+                        Return _cell.NumericCellValue
+                    Case CellType.Boolean
+                        Return _cell.BooleanCellValue
+                    Case CellType.Blank
+                        Return Nothing
+                    Case Else
+                        Return _cell.ToString()
+                End Select
+            End Get
+        End Property
+    End Class
+End Namespace
+
+Namespace Foxtable
+
+    ''' <summary>The Mandarin reading of a Chinese character, tone marks dropped.</summary>
+    Public Class chs2py
+        Private Shared _readings As Dictionary(Of Char, String)
+        Public Shared ReadingsFile As String = "/usr/share/unicode/Unihan_Readings.txt.bz2"
+
+        ''' <summary>The reading, or "" for a character that has none.</summary>
+        Public Shared Function convert(c As Char) As String
+            If _readings Is Nothing Then _readings = LoadReadings()
+            Dim r As String = Nothing
+            Return If(_readings.TryGetValue(c, r), r, "")
+        End Function
+
+        Private Shared Function LoadReadings() As Dictionary(Of Char, String)
+            Dim readings As New Dictionary(Of Char, String)
+            Using s = New BZip2InputStream(IO.File.OpenRead(ReadingsFile)), reader = New IO.StreamReader(s)
+                Do
+                    Dim line = reader.ReadLine()
+                    If line Is Nothing Then Exit Do
+                    Dim f = line.Split(ControlChars.Tab)
+                    If f.Length < 3 OrElse f(1) <> "kMandarin" Then Continue Do
+                    Dim code = Integer.Parse(f(0).Substring(2), Globalization.NumberStyles.HexNumber)
+                    If code > &HFFFF Then Continue Do
+                    readings(ChrW(code)) = WithoutTones(f(2).Split(" "c)(0))
+                Loop
+            End Using
+            Return readings
+        End Function
+
+        Private Shared Function WithoutTones(reading As String) As String
+            Dim plain = New String(reading.Normalize(Text.NormalizationForm.FormD).Where(Function(ch) Globalization.CharUnicodeInfo.GetUnicodeCategory(ch) <> Globalization.UnicodeCategory.NonSpacingMark).ToArray())
+            Return plain.Normalize(Text.NormalizationForm.FormC)
+        End Function
+    End Class
+End Namespace
+
+Namespace Foxtable
+
+    ''' <summary>Writes a table to Excel through NPOI and to PDF through PDFsharp.</summary>
+    Friend Module TableExport
+        ''' <summary>The columns and rows to write: the visible ones, or all of them.</summary>
+        Friend Function Columns(t As Table) As List(Of Col)
+            Return t.Cols.Where(Function(c) c.Visible).ToList()
+        End Function
+
+        Friend Sub SaveExcel(t As Table, fileName As String, sheetName As String, flags As SaveExcelFlags)
+            Dim book As IWorkbook = If(fileName.EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase), CType(New NPOI.XSSF.UserModel.XSSFWorkbook(), IWorkbook), New NPOI.HSSF.UserModel.HSSFWorkbook())
+            Dim sheet = book.CreateSheet(sheetName)
+            Dim cols = If(flags IsNot Nothing AndAlso flags.VisibleOnly, Columns(t), t.Cols.ToList())
+            Dim offset = If(flags IsNot Nothing AndAlso flags.RowNumber, 1, 0)
+            Dim header = sheet.CreateRow(0)
+            For i = 0 To cols.Count - 1
+                header.CreateCell(i + offset).SetCellValue(cols(i).Name)
+            Next
+            Dim r = 1
+            For Each row In t.Rows
+                Dim x = sheet.CreateRow(r)
+                If offset = 1 Then x.CreateCell(0).SetCellValue(r)
+                For i = 0 To cols.Count - 1
+                    Dim v = row(cols(i).Name)
+                    Dim cell = x.CreateCell(i + offset)
+                    If v Is Nothing Then Continue For
+                    If TypeOf v Is Date Then
+                        cell.SetCellValue(CDate(v).ToString("yyyy-MM-dd HH:mm:ss"))
+                    ElseIf TypeOf v Is Boolean Then
+                        cell.SetCellValue(CBool(v))
+                    ElseIf cols(i).IsNumeric Then
+                        cell.SetCellValue(CDbl(v))
+                    Else
+                        cell.SetCellValue(CStr(v))
+                    End If
+                Next
+                r += 1
+            Next
+            Using s = IO.File.Create(fileName)
+                book.Write(s)
+            End Using
+        End Sub
+
+        ''' <summary>Serves PDFsharp the TrueType font Debian ships with the Chinese glyphs.</summary>
+        Private Class FontResolver
+            Implements PdfSharp.Fonts.IFontResolver
+            Public Shared FontFile As String = "/usr/share/fonts/truetype/droid/DroidSansFallbackFull.ttf"
+
+            Public Function ResolveTypeface(familyName As String, bold As Boolean, italic As Boolean) As PdfSharp.Fonts.FontResolverInfo Implements PdfSharp.Fonts.IFontResolver.ResolveTypeface
+                Return New PdfSharp.Fonts.FontResolverInfo("Fallback")
+            End Function
+
+            Public Function GetFont(faceName As String) As Byte() Implements PdfSharp.Fonts.IFontResolver.GetFont
+                Return IO.File.ReadAllBytes(FontFile)
+            End Function
+        End Class
+
+        ''' <summary>Writes the visible rows and columns with the title, subtitle and page footer of PrintInfo.</summary>
+        Friend Sub SavePDF(t As Table, fileName As String)
+            If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing Then PdfSharp.Fonts.GlobalFontSettings.FontResolver = New FontResolver
+            Dim info = t.PrintInfo
+            Dim doc As New PdfSharp.Pdf.PdfDocument
+            Dim cols = Columns(t)
+            Dim font As New PdfSharp.Drawing.XFont("Fallback", 9)
+            Dim titleFont As New PdfSharp.Drawing.XFont("Fallback", 16)
+            Dim rows = t.Rows.ToList()
+            Dim pages As New List(Of PdfSharp.Pdf.PdfPage)
+            Dim index = 0
+            Do
+                Dim page = doc.AddPage()
+                page.Size = PdfSharp.PageSize.A4
+                If info.LandScape Then page.Orientation = PdfSharp.PageOrientation.Landscape
+                pages.Add(page)
+                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
+                    Dim y = 40.0
+                    If pages.Count = 1 Then
+                        If info.Title > "" Then g.DrawString(info.Title, titleFont, PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(0, y, page.Width.Point, 24), PdfSharp.Drawing.XStringFormats.TopCenter)
+                        y += 28
+                        If info.SubTitle > "" Then g.DrawString(info.SubTitle, font, PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(0, y, page.Width.Point, 14), PdfSharp.Drawing.XStringFormats.TopCenter)
+                        y += 20
+                    End If
+                    Dim width = (page.Width.Point - 60) / Math.Max(1, cols.Count)
+                    For i = 0 To cols.Count - 1
+                        g.DrawString(cols(i).Name, font, PdfSharp.Drawing.XBrushes.Black, 30 + i * width, y + 10)
+                    Next
+                    y += 16
+                    While index < rows.Count AndAlso y < page.Height.Point - 50
+                        For i = 0 To cols.Count - 1
+                            Dim v = rows(index)(cols(i).Name)
+                            g.DrawString(If(v Is Nothing, "", Convert.ToString(v)), font, PdfSharp.Drawing.XBrushes.Black, 30 + i * width, y + 10)
+                        Next
+                        y += 14
+                        index += 1
+                    End While
+                End Using
+            Loop While index < rows.Count
+            For i = 0 To pages.Count - 1
+                If info.PageFooter > "" Then
+                    Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(pages(i))
+                        Dim h = pages(i).Height.Point
+                        If info.PageFooterLine Then g.DrawLine(PdfSharp.Drawing.XPens.Black, 30, h - 36, pages(i).Width.Point - 30, h - 36)
+                        g.DrawString(info.PageFooter.Replace("[PageNo]", CStr(i + 1)).Replace("[PageCount]", CStr(pages.Count)), font, PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(0, h - 32, pages(i).Width.Point, 14), PdfSharp.Drawing.XStringFormats.TopCenter)
+                    End Using
+                End If
+            Next
+            doc.Save(fileName)
+        End Sub
+    End Module
+End Namespace

@@ -1,0 +1,445 @@
+' Stand-in for the host program's tables as the user sees them: a Table is a filtered, sorted
+' view on a DataTable, shown in a grid, with a current row.
+Imports System.Data
+
+Namespace Foxtable
+
+    Public Class Table
+        Public Name As String
+        Private _dataTable As DataTable
+        Private _view As DataView
+        Private _position As Integer = -1
+        Private _grid As C1.Win.C1FlexGrid.C1FlexGrid
+        Public AllowEdit As Boolean = True
+        Public ExtendLastCol As Boolean
+        Public AllowResizeRow As Boolean = True
+        Public GroupAboveData As Boolean
+        Public TreeVisible As Boolean
+        Public SpillNode As Boolean
+        Public FocusRect As Boolean
+        Public ReadOnly SubtotalGroups As New List(Of SubtotalGroup)
+        Public ReadOnly PrintInfo As New PrintInfo
+        Friend ReadOnly ColumnSettings As New Dictionary(Of String, Col)(StringComparer.OrdinalIgnoreCase)
+
+        Public Sub New(name As String, table As DataTable)
+            Me.Name = name
+            DataSource = table
+        End Sub
+
+        Public Property DataSource As DataTable
+            Get
+                Return _dataTable
+            End Get
+            Set(value As DataTable)
+                _dataTable = value
+                _view = New DataView(value.BaseTable)
+                If _grid IsNot Nothing Then _grid.DataSource = _view
+                Refresh()
+            End Set
+        End Property
+
+        Public ReadOnly Property DataTable As DataTable
+            Get
+                Return _dataTable
+            End Get
+        End Property
+
+        Public Property Filter As String
+            Get
+                Return _view.RowFilter
+            End Get
+            Set(value As String)
+                _view.RowFilter = value
+                Refresh()
+            End Set
+        End Property
+
+        Public Property Sort As String
+            Get
+                Return _view.Sort
+            End Get
+            Set(value As String)
+                _view.Sort = value
+            End Set
+        End Property
+
+        ''' <summary>Keeps the position inside the rows after rows come or go.</summary>
+        Friend Sub Refresh()
+            If _position >= _view.Count Then Position = _view.Count - 1
+            If _position < 0 AndAlso _view.Count > 0 Then Position = 0
+        End Sub
+
+        ''' <summary>Moving the current row raises the table's CurrentChanged.</summary>
+        Public Property Position As Integer
+            Get
+                Return _position
+            End Get
+            Set(value As Integer)
+                If value < -1 OrElse value >= _view.Count Then Return
+                Dim changed = value <> _position
+                _position = value
+                If _grid IsNot Nothing AndAlso value >= 0 AndAlso _grid.RowCount > value AndAlso _grid.ColumnCount > 0 AndAlso (_grid.CurrentCell Is Nothing OrElse _grid.CurrentCell.RowIndex <> value) Then
+                    Dim col = _grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Visible)
+                    If col IsNot Nothing Then _grid.CurrentCell = _grid(col.Index, value)
+                End If
+                If Not changed Then Return
+                Forms.RefreshBound()
+                _dataTable.Raise("CurrentChanged", New TableEventArgs With {.Table = Me})
+            End Set
+        End Property
+
+        Public ReadOnly Property Current As Row
+            Get
+                If _position < 0 OrElse _position >= _view.Count Then Return Nothing
+                Return New Row(Me, _view(_position).Row, _position)
+            End Get
+        End Property
+
+        Public ReadOnly Property Rows As RowCollection
+            Get
+                Return New RowCollection(Me)
+            End Get
+        End Property
+
+        Friend Function RowAt(index As Integer) As Row
+            Return New Row(Me, _view(index).Row, index)
+        End Function
+
+        Friend ReadOnly Property Count As Integer
+            Get
+                Return _view.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property Cols As ColCollection
+            Get
+                Return New ColCollection(Me)
+            End Get
+        End Property
+
+        Public Function AddNew() As Row
+            _dataTable.AddNew()
+            Position = _view.Count - 1
+            Return Current
+        End Function
+
+        ''' <summary>The row's place in this table, or -1.</summary>
+        Public Function FindRow(row As DataRow) As Integer
+            If row Is Nothing Then Return -1
+            For i = 0 To _view.Count - 1
+                If _view(i).Row Is row.BaseRow Then Return i
+            Next
+            Return -1
+        End Function
+
+        Public Sub StopRedraw()
+            If _grid IsNot Nothing Then _grid.SuspendLayout()
+        End Sub
+
+        Public Sub ResumeRedraw()
+            If _grid IsNot Nothing Then _grid.ResumeLayout()
+        End Sub
+
+        ''' <summary>Shows the named columns at the given widths ("name|width|name|width") and hides the others.</summary>
+        Public Sub SetColVisibleWidth(spec As String)
+            Dim parts = spec.Split("|"c)
+            Dim widths As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+            For i = 0 To parts.Length - 2 Step 2
+                widths(parts(i)) = CInt(Val(parts(i + 1)))
+            Next
+            For Each c As DataColumn In _dataTable.BaseTable.Columns
+                Dim col = Cols(c.ColumnName)
+                col.Visible = widths.ContainsKey(c.ColumnName)
+                If col.Visible Then col.Width = widths(c.ColumnName)
+            Next
+        End Sub
+
+        Public ReadOnly Property Grid As C1.Win.C1FlexGrid.C1FlexGrid
+            Get
+                If _grid Is Nothing Then
+                    _grid = New C1.Win.C1FlexGrid.C1FlexGrid With {.DataSource = _view, .Table = Me}
+                End If
+                Return _grid
+            End Get
+        End Property
+
+        Friend ReadOnly Property HasGrid As Boolean
+            Get
+                Return _grid IsNot Nothing
+            End Get
+        End Property
+
+        ''' <summary>The selected column of the grid, or -1.</summary>
+        Public ReadOnly Property ColSel As Integer
+            Get
+                If _grid Is Nothing OrElse _grid.CurrentCell Is Nothing Then Return -1
+                Return _grid.CurrentCell.ColumnIndex
+            End Get
+        End Property
+
+        ''' <summary>The text of the selected cell.</summary>
+        Public ReadOnly Property Text As String
+            Get
+                If Current Is Nothing OrElse ColSel < 0 Then Return ""
+                Return CStr(If(Current(ColSel), "")) & ""
+            End Get
+        End Property
+
+        Public Sub [Select](row1 As Integer, col1 As Integer, Optional row2 As Integer = -1, Optional col2 As Integer = -1)
+            Position = row1
+        End Sub
+
+        Public Function Focus() As Boolean
+            Return _grid IsNot Nothing AndAlso _grid.Focus()
+        End Function
+
+        Public Sub StartEditing()
+            If _grid IsNot Nothing AndAlso AllowEdit Then _grid.BeginEdit(True)
+        End Sub
+
+        Public Sub SaveExcel(fileName As String, sheetName As String, Optional flags As SaveExcelFlags = Nothing)
+            TableExport.SaveExcel(Me, fileName, sheetName, flags)
+        End Sub
+
+        Public Sub SavePDF(fileName As String)
+            TableExport.SavePDF(Me, fileName)
+        End Sub
+
+        ''' <summary>Adds a total row of each group's TotalOn column below the data.</summary>
+        Public Sub Subtotal()
+            For Each g In SubtotalGroups
+                If g.Aggregate = AggregateEnum.Sum AndAlso _dataTable.BaseTable.Columns.Contains(g.TotalOn) Then
+                    Dim total = _dataTable.BaseTable.Compute("Sum([" & g.TotalOn & "])", _view.RowFilter)
+                    Dim r = _dataTable.BaseTable.NewRow()
+                    r(g.TotalOn) = total
+                    Dim textCol = _dataTable.BaseTable.Columns.Cast(Of DataColumn).FirstOrDefault(Function(c) c.DataType Is GetType(String))
+                    If textCol IsNot Nothing Then r(textCol) = g.Caption
+                    _dataTable.BaseTable.Rows.Add(r)
+                    r.AcceptChanges()
+                End If
+            Next
+        End Sub
+    End Class
+
+    Public Class RowCollection
+        Implements IEnumerable(Of Row)
+        Private ReadOnly _table As Table
+
+        Public Sub New(table As Table)
+            _table = table
+        End Sub
+
+        Default Public ReadOnly Property Item(index As Integer) As Row
+            Get
+                Return _table.RowAt(index)
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _table.Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of Row) Implements IEnumerable(Of Row).GetEnumerator
+            Return Enumerable.Range(0, _table.Count).Select(Function(i) _table.RowAt(i)).ToList().GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Class Row
+        Public ReadOnly Table As Table
+        Public ReadOnly DataRow As DataRow
+        Public ReadOnly Index As Integer
+
+        Public Sub New(table As Table, row As System.Data.DataRow, index As Integer)
+            Me.Table = table
+            DataRow = table.DataTable.Wrap(row)
+            Me.Index = index
+        End Sub
+
+        Default Public Property Item(column As Object) As Object
+            Get
+                Return DataRow(ColumnName(column))
+            End Get
+            Set(value As Object)
+                DataRow(ColumnName(column)) = value
+            End Set
+        End Property
+
+        Private Function ColumnName(column As Object) As String
+            If TypeOf column Is String Then Return column
+            Return Table.Cols(CInt(column)).Name
+        End Function
+
+        Public Function IsNull(column As Object) As Boolean
+            Return DataRow.IsNull(ColumnName(column))
+        End Function
+
+        Public Sub Save()
+            DataRow.Save()
+        End Sub
+
+        Public Sub Delete()
+            DataRow.Delete()
+        End Sub
+
+        ''' <summary>Adds a copy of this row, which becomes the current row.</summary>
+        Public Function Clone() As Row
+            Dim copy = Table.AddNew()
+            For Each c As DataColumn In DataRow.BaseRow.Table.Columns
+                If c.ColumnName <> "_Identify" AndAlso c.ColumnName <> "_SortKey" Then copy.DataRow.BaseRow(c) = DataRow.BaseRow(c)
+            Next
+            Return copy
+        End Function
+    End Class
+
+    Public Class ColCollection
+        Implements IEnumerable(Of Col)
+        Private ReadOnly _table As Table
+
+        Public Sub New(table As Table)
+            _table = table
+        End Sub
+
+        Private Function Names() As List(Of String)
+            Return _table.DataTable.BaseTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).Where(Function(n) Not n.StartsWith("_")).ToList()
+        End Function
+
+        Default Public ReadOnly Property Item(column As Object) As Col
+            Get
+                Dim name = If(TypeOf column Is String, CStr(column), Names()(CInt(column)))
+                If Not _table.ColumnSettings.ContainsKey(name) Then _table.ColumnSettings(name) = New Col(_table, name)
+                Return _table.ColumnSettings(name)
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Names().Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of Col) Implements IEnumerable(Of Col).GetEnumerator
+            Return Names().Select(Function(n) Item(n)).GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Class Col
+        Public ReadOnly Table As Table
+        Public ReadOnly Name As String
+        Public Visible As Boolean = True
+        Public Width As Integer = 80
+        Public AllowEdit As Boolean = True
+        Public ComboList As String
+        Public ImageMap As ImageMap
+
+        Public Sub New(table As Table, name As String)
+            Me.Table = table
+            Me.Name = name
+        End Sub
+
+        Public ReadOnly Property DataCol As DataCol
+            Get
+                Return Table.DataTable.DataCols(Name)
+            End Get
+        End Property
+
+        Public ReadOnly Property IsNumeric As Boolean
+            Get
+                Return DataCol.IsNumeric
+            End Get
+        End Property
+
+        Public ReadOnly Property IsDate As Boolean
+            Get
+                Return DataCol.IsDate
+            End Get
+        End Property
+
+        Public ReadOnly Property IsString As Boolean
+            Get
+                Return DataCol.IsString
+            End Get
+        End Property
+
+        Public ReadOnly Property IsBoolean As Boolean
+            Get
+                Return DataCol.IsBoolean
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The tables shown: one for each loaded data table, and those of the forms' table controls.</summary>
+    Public Class TableCollection
+        Implements IEnumerable(Of Table)
+        Friend ReadOnly All As New List(Of Table)
+
+        Default Public ReadOnly Property Item(name As String) As Table
+            Get
+                Return All.FirstOrDefault(Function(t) String.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase))
+            End Get
+        End Property
+
+        Friend Sub Refresh(table As DataTable)
+            For Each t In All
+                If t.DataTable Is table Then t.Refresh()
+            Next
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator(Of Table) Implements IEnumerable(Of Table).GetEnumerator
+            Return All.ToList().GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Enum AggregateEnum
+        Sum
+        Count
+        Average
+        Max
+        Min
+    End Enum
+
+    Public Class SubtotalGroup
+        Public Aggregate As AggregateEnum
+        Public GroupOn As String
+        Public TotalOn As String
+        Public Caption As String
+    End Class
+
+    ''' <summary>Maps a cell's value to an image file shown in its place.</summary>
+    Public Class ImageMap
+        Public ReadOnly Images As New Dictionary(Of String, String)
+
+        Public Sub Add(value As String, imageFile As String)
+            Images(value) = imageFile
+        End Sub
+    End Class
+
+    Public Class PrintInfo
+        Public Title As String
+        Public SubTitle As String
+        Public PageFooter As String
+        Public PageFooterLine As Boolean
+        Public LandScape As Boolean
+        Public PaperKind As System.Drawing.Printing.PaperKind
+        Public FitIntoPage As Boolean
+    End Class
+
+    Public Class SaveExcelFlags
+        Public RowNumber As Boolean
+        Public CellStyle As Boolean
+        Public VisibleOnly As Boolean
+    End Class
+End Namespace
