@@ -50,7 +50,9 @@ Namespace Foxtable
             If LoadFilter > "" Then sql &= " WHERE " & LoadFilter
             Dim loaded = Connections.Query(ConnectionName, sql, Nothing)
             BaseTable.Rows.Clear()
-            BaseTable.Merge(loaded, False, MissingSchemaAction.Add)
+            For Each r As System.Data.DataRow In loaded.Rows
+                BaseTable.ImportRow(r)
+            Next
             BaseTable.AcceptChanges()
             Tables.Refresh(Me)
         End Sub
@@ -493,6 +495,8 @@ Namespace Foxtable
                     Using reader = cmd.ExecuteReader()
                         result.Load(reader)
                     End Using
+                    result.PrimaryKey = Nothing
+                    result.Constraints.Clear()
                     For Each c As DataColumn In result.Columns
                         c.ReadOnly = False
                         c.AllowDBNull = True
@@ -538,6 +542,9 @@ Namespace Foxtable
             Dim t = Known(name)
             Loaded.Add(t)
             t.Load()
+            If Tables(name) IsNot Nothing Then Return
+            Tables.All.Add(New Table(name, t))
+            BaseMainForm.AddTable(Tables(name))
         End Sub
 
         ''' <summary>Unloads the tables named, separated by "|".</summary>

@@ -100,6 +100,11 @@ Namespace Foxtable.WinForm
 
         Private Sub Build()
             _controls.Clear()
+            If Definition.@loads IsNot Nothing Then
+                For Each t In Definition.@loads.Split("|"c)
+                    DataTables.Load(t)
+                Next
+            End If
             _base = New SWF.Form With {.Text = If(Definition.@text, Name), .Name = Name}
             _base.Size = New Size(CInt(If(Definition.@width, "900")), CInt(If(Definition.@height, "600")))
             _panel = New SWF.FlowLayoutPanel With {.Dock = SWF.DockStyle.Fill, .AutoScroll = True}
@@ -110,11 +115,20 @@ Namespace Foxtable.WinForm
         End Sub
 
         Private Sub AddChildren(parent As XElement, container As SWF.Control)
+            If TypeOf container Is SWF.TabPage Then
+                Dim flow As New SWF.FlowLayoutPanel With {.Dock = SWF.DockStyle.Fill, .AutoScroll = True}
+                container.Controls.Add(flow)
+                container = flow
+            End If
             For Each x In parent.Elements()
                 Select Case x.Name.LocalName
                     Case "Panel1", "Panel2"
                         Dim split = CType(container, SWF.SplitContainer)
                         AddChildren(x, If(x.Name.LocalName = "Panel1", split.Panel1, split.Panel2))
+                        Continue For
+                    Case "Node"
+                        ' A root node of a tree, with an empty child so that it can be expanded.
+                        CType(container, TreeView).Nodes.Add(x.@name, x.@text, "").Nodes.Add("")
                         Continue For
                 End Select
                 Dim c = MakeControl(x)
@@ -133,7 +147,6 @@ Namespace Foxtable.WinForm
             If x.@bind IsNot Nothing Then c.Tag = x.@bind
             If x.@visible = "False" Then c.Visible = False
             If TypeOf c Is Table Then CType(c, Table).Table = TableFor(x)
-            If TypeOf c Is SWF.TreeView AndAlso x.@root IsNot Nothing Then CType(c, TreeView).Nodes.Add(CStr(If(x.@rootName, "0")), x.@root, "")
             If TypeOf c Is SWF.SplitContainer Then c.Size = New Size(If(c.Width > 150, c.Width, 860), If(c.Height > 100, c.Height, 400))
             If TypeOf c Is SWF.TabControl OrElse TypeOf c Is SWF.Panel AndAlso Not TypeOf c Is Table Then c.Size = New Size(If(c.Width > 200, c.Width, 860), If(c.Height > 100, c.Height, 300))
             If TypeOf c Is SWF.TreeView OrElse TypeOf c Is SWF.RichTextBox OrElse TypeOf c Is SWF.ListView Then c.Size = New Size(If(c.Width > 100, c.Width, 260), If(c.Height > 100, c.Height, 260))
@@ -261,6 +274,14 @@ Namespace Foxtable.WinForm
             For Each f In _forms.Values
                 If f.Opened Then f.RefreshBound()
             Next
+        End Sub
+
+        ''' <summary>Closes every form and forgets them, as when another project is opened.</summary>
+        Friend Sub Clear()
+            For Each f In _forms.Values
+                f.Close()
+            Next
+            _forms.Clear()
         End Sub
     End Class
 End Namespace

@@ -128,12 +128,13 @@ Namespace Foxtable
 
     Public Class FileSystem
         Public Function FileExists(fileName As String) As Boolean
-            Return IO.File.Exists(fileName)
+            Return IO.File.Exists(fileName.Replace("\", "/"))
         End Function
 
         ''' <summary>Writes or appends text, making the file's folder when it is missing.</summary>
         Public Sub WriteAllText(fileName As String, text As String, append As Boolean, Optional encoding As System.Text.Encoding = Nothing)
-            Dim folder = IO.Path.GetDirectoryName(fileName.Replace("\", "/"))
+            fileName = fileName.Replace("\", "/")
+            Dim folder = IO.Path.GetDirectoryName(fileName)
             If folder > "" Then IO.Directory.CreateDirectory(folder)
             If append Then
                 IO.File.AppendAllText(fileName, text, If(encoding, System.Text.Encoding.UTF8))

@@ -232,7 +232,7 @@ Partial Module UserCode
           Else
             ' A missing row is reported and logged, and the loop goes on with the remaining nodes.
             MessageBox.Show("没有找到" & strFind)
-            Functions.Execute("系统开发日志", 1, "通讯录向下移动", "没有找到" & strFind)
+            Functions.Execute("运行时_写日志", 1, "通讯录向下移动", "没有找到" & strFind)
           End If
         End If
       Next

@@ -362,7 +362,7 @@ g.Styles.EmptyArea.BackColor = Color.White
                         dr("节点索引") = n.Index
                     Else
                         MessageBox.Show("没有找到" & Filter)
-                        OO_00oOO.Functions.Execute("系统开发日志", 1, "通讯录向上移动", "没有找到" & Filter)
+                        OO_00oOO.Functions.Execute("运行时_写日志", 1, "通讯录向上移动", "没有找到" & Filter)
                     End If
                 End If
             Next n
@@ -452,6 +452,24 @@ Dim Tal As Foxtable.Table = e.Form.Controls("TblImport").Table
 '''Arguments: Form 当前窗体, Sender 事件源
 '''</remarks>
     e.Form.Close()
+  End Sub
+#End Region
+
+#Region "AN8vQd2WzKfT5hLxR 导航按钮"
+    Public Sub AN8vQd2WzKfT5hLxR(e as Foxtable.ControlEventArgs)
+'''<summary>
+'''控件的Click事件
+'''</summary>
+'''<param name="e">包含控件,当前数据行等对象</param>
+'''<remarks>
+'''FileName: 导航按钮
+'''FunctionID: AN8vQd2WzKfT5hLxR
+'''Module: button1
+'''Event: Click
+'''Arguments: Form 当前窗体, Sender 事件源
+'''</remarks>
+    ' Shared by the navigation buttons: Btn_收入管理 opens the form 收入管理, and so on.
+    OO_00oOO.Forms(e.Sender.Name.Substring(4)).Open(Int32.MaxValue, Int32.MaxValue)
   End Sub
 #End Region
 

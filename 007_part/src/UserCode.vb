@@ -424,6 +424,16 @@ Module UserCode
     End Function
 
     '*******************************************************
+    Public Function 状态栏显示时间(Args() As Object) As Object
+
+        ' The status bar button is created by the start, so nothing is shown before it exists.
+        If BtnShowDayTime Is Nothing Then Return False
+        BtnShowDayTime.Text = Format(Date.Now, "yyyy年MM月dd日 HH:mm:ss")
+        Return True
+
+    End Function
+
+    '*******************************************************
     Public Function 删除子节点(Args() As Object) As Object
 
         Dim GLnode As Foxtable.WinForm.TreeNode = Args(0)
