@@ -22,6 +22,7 @@ Namespace C1.Win.C1Command
 
     Public Class C1DockingTab
         Inherits System.Windows.Forms.TabControl
+        Public BorderStyle As System.Windows.Forms.BorderStyle
     End Class
 
     Public Class C1DockingTabPage

@@ -19,9 +19,12 @@ Namespace Foxtable.WinForm
             Me.Definition = definition
         End Sub
 
+        Private _opened As Boolean
+
+        ''' <summary>From Open until the window closes, also while it sits inside another control.</summary>
         Public ReadOnly Property Opened As Boolean
             Get
-                Return _base IsNot Nothing AndAlso Not _base.IsDisposed AndAlso _base.Visible
+                Return _opened AndAlso _base IsNot Nothing AndAlso Not _base.IsDisposed
             End Get
         End Property
 
@@ -62,6 +65,7 @@ Namespace Foxtable.WinForm
                 f.Location = New Point(x, y)
             End If
             f.Show()
+            _opened = True
             RefreshBound()
             Handlers.Raise(CStr(Definition.@AfterLoad), Me, f, EventArgs.Empty)
         End Sub
@@ -110,8 +114,13 @@ Namespace Foxtable.WinForm
             _panel = New SWF.FlowLayoutPanel With {.Dock = SWF.DockStyle.Fill, .AutoScroll = True}
             _base.Controls.Add(_panel)
             AddChildren(Definition, _panel)
+            AddHandler _base.FormClosed, Sub() _opened = False
             Dim closing = CStr(Definition.@BeforeClose)
             If closing IsNot Nothing Then AddHandler _base.FormClosing, Sub(s, e) Handlers.Raise(closing, Me, _base, e)
+            For Each a In Definition.Attributes()
+                Dim ev = GetType(SWF.Form).GetEvent(a.Name.LocalName)
+                If ev IsNot Nothing Then Handlers.Bind(ev, a.Value, Me, _base)
+            Next
         End Sub
 
         Private Sub AddChildren(parent As XElement, container As SWF.Control)

@@ -53,11 +53,11 @@ Namespace Foxtable
             End Set
         End Property
 
-        ''' <summary>The table whose grid has the focus, else the main table.</summary>
+        ''' <summary>The table whose grid the user worked in last, else the main table.</summary>
         Public ReadOnly Property CurrentTable As Table
             Get
-                Dim grid = Tables.FirstOrDefault(Function(t) t.HasGrid AndAlso t.Grid.ContainsFocus)
-                Return If(grid, If(MainTable, Tables.FirstOrDefault()))
+                If Table.LastUsed IsNot Nothing AndAlso Tables.Contains(Table.LastUsed) Then Return Table.LastUsed
+                Return If(MainTable, Tables.FirstOrDefault())
             End Get
         End Property
 

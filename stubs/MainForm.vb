@@ -22,6 +22,7 @@ Namespace Foxtable
             Controls.Add(Ribbon)
             Controls.Add(MainMenuStrip)
             Controls.Add(StatusBar)
+            AddHandler Ribbon.Selected, AddressOf RibbonMenu.Menus.TabSelected
             AddHandler _idle.Tick, Sub() RaiseIdle()
             _idle.Start()
         End Sub

@@ -47,6 +47,7 @@ Namespace Foxtable
                     Forms.Define(f)
                 Next
             End If
+            If IO.File.Exists(ProjectPath & "menus.xml") Then RibbonMenu.Menus.Build(XElement.Load(ProjectPath & "menus.xml"))
         End Sub
     End Module
 End Namespace

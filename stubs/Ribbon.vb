@@ -2,6 +2,7 @@
 ' named context menus, each a WinForms tool strip item whose click calls the handler the
 ' project's menus (project/menus.xml) name.
 Imports System.Drawing
+Imports System.Xml.Linq
 Imports SWF = System.Windows.Forms
 
 Namespace Foxtable.RibbonMenu
@@ -246,7 +247,103 @@ Namespace Foxtable.RibbonMenu
         Public Visible As Boolean = True
     End Class
 
+    ''' <summary>Builds the menus of project/menus.xml and calls the handlers their items name.</summary>
     Friend Module Menus
+        Friend Sub Build(x As XElement)
+            Dim main = BaseMainForm
+            main.Ribbon.TabPages.Clear()
+            RibbonTabs.Clear()
+            OO_00oOO.ApplicationMenu.Menu.DropDownItems.Clear()
+            OO_00oOO.ConfigBar.Strip.Items.Clear()
+            ContextMenus.All.Clear()
+            For Each t In x.<ribbon>.<tab>
+                Dim page As New SWF.TabPage(t.@text) With {.Name = t.@name, .Tag = t.@Selected}
+                Dim strip As New SWF.ToolStrip With {.Dock = SWF.DockStyle.Fill}
+                For Each i In t.Elements()
+                    strip.Items.Add(MakeItem(i, False))
+                Next
+                page.Controls.Add(strip)
+                main.Ribbon.TabPages.Add(page)
+                RibbonTabs.Add(New Tab(page, main.Ribbon))
+            Next
+            For Each i In x.<appmenu>.Elements()
+                OO_00oOO.ApplicationMenu.Menu.DropDownItems.Add(MakeItem(i, True))
+            Next
+            For Each i In x.<configbar>.Elements()
+                OO_00oOO.ConfigBar.Strip.Items.Add(MakeItem(i, False))
+            Next
+            For Each m In x.<contextmenu>
+                ContextMenus.All.Add(MakeMenu(m))
+            Next
+        End Sub
+
+        ''' <summary>A ribbon tab being selected calls its handler.</summary>
+        Friend Sub TabSelected(sender As Object, e As SWF.TabControlEventArgs)
+            If e.TabPage Is Nothing Then Return
+            Raise(CStr(e.TabPage.Tag), sender, Function(a) If(a = "Tab", RibbonTabs.FirstOrDefault(Function(t) t.Page Is e.TabPage), Nothing))
+        End Sub
+
+        Private Function MakeMenu(x As XElement) As ContextMenu
+            Dim m As New ContextMenu With {.Name = x.@name}
+            For Each i In x.Elements()
+                m.Strip.Items.Add(MakeItem(i, True))
+            Next
+            Dim opening = CStr(x.@Opening)
+            If opening IsNot Nothing Then AddHandler m.Strip.Opening, Sub(s, e) Raise(opening, s, Function(a) If(a = "ContextMenu", m, Nothing))
+            Return m
+        End Function
+
+        Private Function MakeItem(x As XElement, inMenu As Boolean) As SWF.ToolStripItem
+            Dim item As SWF.ToolStripItem
+            Dim handler = CStr(x.@Click)
+            Select Case x.Name.LocalName
+                Case "dropdown"
+                    Dim menu = MakeMenu(x)
+                    item = New SWF.ToolStripDropDownButton With {.DropDown = menu.Strip}
+                Case "menu"
+                    Dim mi As New SWF.ToolStripMenuItem
+                    For Each i In x.Elements()
+                        mi.DropDownItems.Add(MakeItem(i, True))
+                    Next
+                    Dim opening = CStr(x.@Opening)
+                    If opening IsNot Nothing Then AddHandler mi.DropDownOpening, Sub(s, e) Raise(opening, s, Function(a) If(a = "CommandMenu", New ContextCommandMenu(mi), Nothing))
+                    item = mi
+                Case "color"
+                    ' A colour picker offers a few colours; choosing one calls the handler with it.
+                    Dim mi As New SWF.ToolStripMenuItem
+                    For Each c In {Color.Black, Color.Red, Color.Blue, Color.Green, Color.Yellow, Color.White}
+                        Dim choice As New SWF.ToolStripMenuItem(c.Name) With {.Name = c.Name, .BackColor = c}
+                        AddHandler choice.Click, Sub(s, e) Raise(handler, s, Function(a) If(a = "ColorPicker", New ColorPicker With {.Color = choice.BackColor}, Nothing))
+                        mi.DropDownItems.Add(choice)
+                    Next
+                    item = mi
+                    handler = Nothing
+                Case Else
+                    If inMenu Then
+                        item = New SWF.ToolStripMenuItem
+                    Else
+                        item = New SWF.ToolStripButton With {.CheckOnClick = x.Name.LocalName = "toggle"}
+                    End If
+            End Select
+            item.Name = x.@name
+            item.Text = x.@text
+            If handler IsNot Nothing Then AddHandler item.Click, Sub(s, e) Raise(handler, s, Function(a) Nothing)
+            Return item
+        End Function
+
+        ''' <summary>Calls the handler with the argument class it declares, its fields filled by name.</summary>
+        Private Sub Raise(handler As String, sender As Object, value As Func(Of String, Object))
+            If handler Is Nothing Then Return
+            Dim m = Parts.FindMethod(handler)
+            If m Is Nothing Then Return
+            Dim args = Activator.CreateInstance(m.GetParameters()(0).ParameterType)
+            For Each f In args.GetType().GetFields()
+                Dim v = If(f.Name = "Sender", sender, value(f.Name))
+                If v IsNot Nothing Then f.SetValue(args, v)
+            Next
+            Parts.Invoke(m, args)
+        End Sub
+
         Friend Function Wrap(item As SWF.ToolStripItem) As ContextItem
             Dim mi = TryCast(item, SWF.ToolStripMenuItem)
             If mi Is Nothing Then Return Nothing

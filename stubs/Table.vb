@@ -21,6 +21,9 @@ Namespace Foxtable
         Public ReadOnly PrintInfo As New PrintInfo
         Friend ReadOnly ColumnSettings As New Dictionary(Of String, Col)(StringComparer.OrdinalIgnoreCase)
 
+        ''' <summary>The table whose grid the user worked in last.</summary>
+        Friend Shared LastUsed As Table
+
         Public Sub New(name As String, table As DataTable)
             Me.Name = name
             DataSource = table
@@ -152,22 +155,52 @@ Namespace Foxtable
                 col.Visible = widths.ContainsKey(c.ColumnName)
                 If col.Visible Then col.Width = widths(c.ColumnName)
             Next
+            ShowColumns()
         End Sub
 
         Public ReadOnly Property Grid As C1.Win.C1FlexGrid.C1FlexGrid
             Get
                 If _grid Is Nothing Then
-                    _grid = New C1.Win.C1FlexGrid.C1FlexGrid With {.DataSource = _view, .Table = Me}
+                    _grid = New C1.Win.C1FlexGrid.C1FlexGrid With {.DataSource = _view, .Table = Me, .AllowUserToAddRows = False}
+                    AddHandler _grid.DataBindingComplete, Sub() ShowColumns()
+                    AddHandler _grid.CurrentCellChanged, Sub() If _grid.CurrentCell IsNot Nothing Then Position = _grid.CurrentCell.RowIndex
+                    AddHandler _grid.CellBeginEdit, Sub(s, e)
+                                                        Dim a As New RowColEventArgs With {.Table = Me, .Cancel = Not AllowEdit}
+                                                        If AllowEdit Then _dataTable.Raise("PrepareEdit", a)
+                                                        e.Cancel = a.Cancel
+                                                    End Sub
+                    AddHandler _grid.Enter, Sub() LastUsed = Me
+                    AddHandler _grid.CellClick, Sub()
+                                                    LastUsed = Me
+                                                    _dataTable.Raise("Click", New RowColEventArgs With {.Table = Me})
+                                                End Sub
+                    AddHandler _grid.CellDoubleClick, Sub() _dataTable.Raise("DoubleClick", New RowColEventArgs With {.Table = Me})
+                    AddHandler _grid.KeyUp, Sub(s, e) _dataTable.Raise("KeyUp", New KeyEventArgs With {.Table = Me, .KeyCode = e.KeyCode})
+                    AddHandler _grid.MouseUp, Sub(s, e) If e.Button = MouseButtons.Right Then ShowContextMenu(e.Location)
                 End If
                 Return _grid
             End Get
         End Property
 
-        Friend ReadOnly Property HasGrid As Boolean
-            Get
-                Return _grid IsNot Nothing
-            End Get
-        End Property
+        ''' <summary>The project's and the table's BeforeShowContextMenu come first; either may cancel the grid's menu.</summary>
+        Private Sub ShowContextMenu(at As Drawing.Point)
+            Dim e As New BeforeShowContextMenuEventArgs
+            If Project.EventModule IsNot Nothing AndAlso Project.EventModule.GetMethod("BeforeShowContextMenu") IsNot Nothing Then Parts.Invoke(Project.EventModule.GetMethod("BeforeShowContextMenu"), e)
+            If Not e.Cancel Then _dataTable.Raise("BeforeShowContextMenu", e)
+            If Not e.Cancel AndAlso ContextMenus("表格编辑菜单") IsNot Nothing Then ContextMenus("表格编辑菜单").Show(_grid, at.X, at.Y)
+        End Sub
+
+        ''' <summary>Shows the grid's columns as set: system columns hidden, the others at their visibility and width.</summary>
+        Private Sub ShowColumns()
+            If _grid Is Nothing Then Return
+            For Each c As DataGridViewColumn In _grid.Columns
+                c.Visible = Not c.DataPropertyName.StartsWith("_")
+                If c.Visible AndAlso ColumnSettings.ContainsKey(c.DataPropertyName) Then
+                    c.Visible = ColumnSettings(c.DataPropertyName).Visible
+                    c.Width = ColumnSettings(c.DataPropertyName).Width
+                End If
+            Next
+        End Sub
 
         ''' <summary>The selected column of the grid, or -1.</summary>
         Public ReadOnly Property ColSel As Integer

@@ -479,6 +479,12 @@ Namespace Foxtable.WinForm
             End Get
         End Property
 
+        Public Shadows ReadOnly Property TabPages(index As Object) As TabPage
+            Get
+                Return New Foxtable.WinForm.TabPageCollection(Me).Item(index)
+            End Get
+        End Property
+
         Public ReadOnly Property SelectedPage As TabPage
             Get
                 Return CType(SelectedTab, TabPage)

@@ -8,6 +8,11 @@ Imports System.Drawing
 
 Module UserCode
 
+    ' The node numbers from the root down to the node last looked for, set by the 递归查找 functions
+    ' and read by the 展开 functions.
+    Private AddrNodePath As New List(Of Int32)
+    Private MemoNodePath As New List(Of Int32)
+
     '----------------------- 共通 -----------------------------
 
     '*******************************************************
@@ -420,6 +425,72 @@ Module UserCode
         FileSys.WriteAllText(strLogFileName, strFnNameLine, True)
         FileSys.WriteAllText(strLogFileName, strFnNote, True)
         FileSys.WriteAllText(strLogFileName, Chr(10) & Chr(13) & Chr(13) & Chr(10), True, System.Text.Encoding.ASCII)
+
+    End Function
+
+    '*******************************************************
+    Public Function 递归查找父节点(Args() As Object) As Object
+
+        Dim nNodeNo As Int32 = Args(0)
+
+        ' The first call starts a new path; the recursive calls pass True to add to it.
+        If Args.Length < 2 Then AddrNodePath.Clear()
+        Dim dr As DataRow = DataTables("通讯录").Find("节点编号 = " & nNodeNo)
+        If dr Is Nothing Then Return False
+        ' Parents come first, so the path runs from the root down to this node.
+        If dr("父节点编号") >= 0 Then Functions.Execute("递归查找父节点", dr("父节点编号"), True)
+        AddrNodePath.Add(nNodeNo)
+        Return True
+
+    End Function
+
+    '*******************************************************
+    Public Function 展开通讯录节点(Args() As Object) As Object
+
+        Return 展开节点(Forms("系统导航窗口").Controls("通讯录树"), AddrNodePath)
+
+    End Function
+
+    '*******************************************************
+    Public Function 递归查找备忘录父节点(Args() As Object) As Object
+
+        Dim nNodeNo As Int32 = Args(0)
+
+        If Args.Length < 2 Then MemoNodePath.Clear()
+        Dim dr As DataRow = DataTables("备忘录").Find("节点编号 = " & nNodeNo)
+        If dr Is Nothing Then Return False
+        If dr("父节点编号") >= 0 Then Functions.Execute("递归查找备忘录父节点", dr("父节点编号"), True)
+        MemoNodePath.Add(nNodeNo)
+        Return True
+
+    End Function
+
+    '*******************************************************
+    Public Function 展开备忘录节点(Args() As Object) As Object
+
+        Return 展开节点(Forms("系统导航窗口").Controls("备忘录树"), MemoNodePath)
+
+    End Function
+
+    ' Expands the tree along the path, each expansion loading the children of that level, and
+    ' selects the last node found. A number missing from the tree ends the walk there.
+    Private Function 展开节点(tvTmp As Foxtable.WinForm.TreeView, listPath As List(Of Int32)) As Boolean
+
+        Dim nodeTmp As Foxtable.WinForm.TreeNode = Nothing
+        Dim nodesTmp As Foxtable.WinForm.TreeNodeCollection = tvTmp.Nodes
+        For Each nNodeNo As Int32 In listPath
+            Dim nodeNext As Foxtable.WinForm.TreeNode = Nothing
+            For Each n As Foxtable.WinForm.TreeNode In nodesTmp
+                If n.Name = CStr(nNodeNo) Then nodeNext = n
+            Next
+            If nodeNext Is Nothing Then Exit For
+            nodeTmp = nodeNext
+            If nNodeNo <> listPath(listPath.Count - 1) Then nodeTmp.Expand()
+            nodesTmp = nodeTmp.Nodes
+        Next
+        If nodeTmp Is Nothing Then Return False
+        tvTmp.SelectedNode = nodeTmp
+        Return True
 
     End Function
 
