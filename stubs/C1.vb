@@ -7,6 +7,12 @@ Namespace C1.Win.C1FlexGrid
         Inherits System.Windows.Forms.DataGridView
         Public Table As Foxtable.Table
         Public ReadOnly Styles As New CellStyleCollection
+        ''' <summary>Shows the totals of the table's subtotal groups below its rows.</summary>
+        Public ReadOnly Footer As New System.Windows.Forms.Label With {.Dock = System.Windows.Forms.DockStyle.Bottom, .Height = 0}
+
+        Public Sub New()
+            Controls.Add(Footer)
+        End Sub
     End Class
 
     Public Class CellStyleCollection

@@ -499,6 +499,7 @@ Namespace Foxtable
                     result.Constraints.Clear()
                     For Each c As DataColumn In result.Columns
                         c.ReadOnly = False
+                        c.AutoIncrement = False
                         c.AllowDBNull = True
                         c.Unique = False
                     Next

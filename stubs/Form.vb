@@ -136,13 +136,38 @@ Namespace Foxtable.WinForm
                         AddChildren(x, If(x.Name.LocalName = "Panel1", split.Panel1, split.Panel2))
                         Continue For
                     Case "Node"
-                        ' A root node of a tree, with an empty child so that it can be expanded.
-                        CType(container, TreeView).Nodes.Add(x.@name, x.@text, "").Nodes.Add("")
+                        AddNode(CType(container, TreeView).Nodes, x, parent.@BeforeExpand IsNot Nothing)
                         Continue For
                 End Select
                 Dim c = MakeControl(x)
                 container.Controls.Add(c)
                 AddChildren(x, c)
+            Next
+        End Sub
+
+        ''' <summary>A node of a tree and the nodes inside it; a node a handler expands gets an empty child so that it can be.</summary>
+        Private Sub AddNode(nodes As TreeNodeCollection, x As XElement, expandable As Boolean)
+            Dim n = nodes.Add(x.@name, x.@text, "")
+            For Each child In x.<Node>
+                AddNode(n.Nodes, child, expandable)
+            Next
+            If expandable AndAlso Not x.<Node>.Any() Then n.Nodes.Add("")
+        End Sub
+
+        ''' <summary>A list bound to a table shows the named columns of each row, the row in its Tag.</summary>
+        Private Sub FillList(list As ListView, x As XElement)
+            DataTables.Load(x.@table)
+            For Each c In x.@columns.Split("|"c)
+                Dim col = list.Columns.Add()
+                col.Name = c
+                col.Text = c
+            Next
+            For Each r In DataTables(x.@table).DataRows
+                Dim row = list.Rows.Add()
+                For Each c In x.@columns.Split("|"c)
+                    row(c) = r(c)
+                Next
+                row.Tag = r
             Next
         End Sub
 
@@ -156,6 +181,7 @@ Namespace Foxtable.WinForm
             If x.@bind IsNot Nothing Then c.Tag = x.@bind
             If x.@visible = "False" Then c.Visible = False
             If TypeOf c Is Table Then CType(c, Table).Table = TableFor(x)
+            If TypeOf c Is ListView AndAlso x.@table IsNot Nothing Then FillList(CType(c, ListView), x)
             If TypeOf c Is SWF.SplitContainer Then c.Size = New Size(If(c.Width > 150, c.Width, 860), If(c.Height > 100, c.Height, 400))
             If TypeOf c Is SWF.TabControl OrElse TypeOf c Is SWF.Panel AndAlso Not TypeOf c Is Table Then c.Size = New Size(If(c.Width > 200, c.Width, 860), If(c.Height > 100, c.Height, 300))
             If TypeOf c Is SWF.TreeView OrElse TypeOf c Is SWF.RichTextBox OrElse TypeOf c Is SWF.ListView Then c.Size = New Size(If(c.Width > 100, c.Width, 260), If(c.Height > 100, c.Height, 260))

@@ -35,10 +35,14 @@ Namespace Foxtable
 
         ''' <summary>Shows a table's grid in the table area.</summary>
         Friend Sub AddTable(t As Table)
-            Dim page As New SWF.TabPage(t.Name) With {.Name = t.Name}
+            TableArea.TabPages.Add(New SWF.TabPage(t.Name) With {.Name = t.Name})
+            ShowTable(t)
+        End Sub
+
+        Friend Sub ShowTable(t As Table)
+            If Not TableArea.TabPages.ContainsKey(t.Name) Then Return
             t.Grid.Dock = SWF.DockStyle.Fill
-            page.Controls.Add(t.Grid)
-            TableArea.TabPages.Add(page)
+            TableArea.TabPages(t.Name).Controls.Add(t.Grid)
         End Sub
     End Class
 End Namespace

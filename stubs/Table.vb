@@ -47,12 +47,17 @@ Namespace Foxtable
             End Get
         End Property
 
+        Private _filter As String = ""
+
+        ''' <summary>Rows added and not yet saved stay in sight whatever the filter.</summary>
         Public Property Filter As String
             Get
-                Return _view.RowFilter
+                Return _filter
             End Get
             Set(value As String)
-                _view.RowFilter = value
+                _filter = If(value, "")
+                Dim keyed = _dataTable.BaseTable.Columns.Contains("_Identify")
+                _view.RowFilter = If(_filter = "" OrElse Not keyed, _filter, "(" & _filter & ") Or _Identify Is Null")
                 Refresh()
             End Set
         End Property
@@ -238,19 +243,16 @@ Namespace Foxtable
             TableExport.SavePDF(Me, fileName)
         End Sub
 
-        ''' <summary>Adds a total row of each group's TotalOn column below the data.</summary>
+        ''' <summary>Shows below the rows each group's total of its TotalOn column.</summary>
         Public Sub Subtotal()
+            Dim totals As New List(Of String)
             For Each g In SubtotalGroups
                 If g.Aggregate = AggregateEnum.Sum AndAlso _dataTable.BaseTable.Columns.Contains(g.TotalOn) Then
-                    Dim total = _dataTable.BaseTable.Compute("Sum([" & g.TotalOn & "])", _view.RowFilter)
-                    Dim r = _dataTable.BaseTable.NewRow()
-                    r(g.TotalOn) = total
-                    Dim textCol = _dataTable.BaseTable.Columns.Cast(Of DataColumn).FirstOrDefault(Function(c) c.DataType Is GetType(String))
-                    If textCol IsNot Nothing Then r(textCol) = g.Caption
-                    _dataTable.BaseTable.Rows.Add(r)
-                    r.AcceptChanges()
+                    totals.Add(g.Caption & " " & g.TotalOn & ": " & CStr(_dataTable.BaseTable.Compute("Sum([" & g.TotalOn & "])", _view.RowFilter)))
                 End If
             Next
+            Grid.Footer.Text = String.Join("  ", totals)
+            Grid.Footer.Height = If(totals.Count > 0, 20, 0)
         End Sub
     End Class
 

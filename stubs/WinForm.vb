@@ -862,6 +862,7 @@ Namespace Foxtable.WinForm
         Implements Control
 
         Public Sub New()
+            View = SWF.View.Details
             FullRowSelect = True
             MultiSelect = False
             HideSelection = False
@@ -972,5 +973,14 @@ Namespace Foxtable.WinForm
                 Controls.Add(value.Grid)
             End Set
         End Property
+
+        ''' <summary>The grid outlives the form: it goes back to the main window.</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing AndAlso _table IsNot Nothing Then
+                Controls.Remove(_table.Grid)
+                BaseMainForm.ShowTable(_table)
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
     End Class
 End Namespace

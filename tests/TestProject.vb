@@ -6,7 +6,7 @@ Imports Xunit
 
 ''' <summary>Opens a fresh copy of the project the way the start does, and answers the message boxes the code shows.</summary>
 Public Module TestProject
-    <ThreadStatic> Private _answers As Queue(Of DialogResult)
+    <ThreadStatic> Private _answers As Queue(Of Object)
     <ThreadStatic> Private _timer As Timer
     ''' <summary>The text of every message box answered, in order.</summary>
     Public ReadOnly Messages As New List(Of String)
@@ -24,12 +24,14 @@ Public Module TestProject
         Next
         Foxtable.Process.Launch = False
         Messages.Clear()
+        Answer()
         Start.Startup(folder)
     End Sub
 
-    ''' <summary>Answers the next message boxes, in order, with these results.</summary>
-    Public Sub Answer(ParamArray results() As DialogResult)
-        If _answers Is Nothing Then _answers = New Queue(Of DialogResult)
+    ''' <summary>Answers the next dialogs, in order: a DialogResult answers a message box, a path a file or
+    ''' folder dialog, other text an input box.</summary>
+    Public Sub Answer(ParamArray results() As Object)
+        If _answers Is Nothing Then _answers = New Queue(Of Object)
         For Each r In results
             _answers.Enqueue(r)
         Next
@@ -40,15 +42,34 @@ Public Module TestProject
         End If
     End Sub
 
+    ''' <summary>A dialog no test expected is cancelled, so that no test waits for ever.</summary>
     Private Sub AnswerOpenBox(sender As Object, e As EventArgs)
-        If _answers.Count = 0 Then Return
+        Const Hidden = BindingFlags.NonPublic Or BindingFlags.Instance
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Messages.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
-                f.DialogResult = _answers.Dequeue()
+            If Not f.Visible OrElse Not f.Modal Then Continue For
+            If _answers.Count = 0 Then
+                Messages.Add("(unanswered) " & f.Text)
+                f.DialogResult = DialogResult.Cancel
                 Return
             End If
+            Dim answer = _answers.Dequeue()
+            If f.GetType().Name = "MessageBoxForm" Then
+                Messages.Add(CStr(f.GetType().GetField("msgbox_text", Hidden).GetValue(f)))
+                f.DialogResult = CType(answer, DialogResult)
+            ElseIf f.GetType().Name = "DialogForm" Then
+                Dim owner = f.GetType().GetField("owner", Hidden).GetValue(f)
+                If TypeOf owner Is FolderBrowserDialog Then
+                    GetType(FolderBrowserDialog).GetField("selectedPath", Hidden).SetValue(owner, answer)
+                    f.DialogResult = DialogResult.OK
+                Else
+                    CType(GetType(FileDialog).GetField("fileNameComboBox", Hidden).GetValue(owner), ComboBox).Text = CStr(answer)
+                    CType(GetType(FileDialog).GetField("openSaveButton", Hidden).GetValue(owner), Button).PerformClick()
+                End If
+            Else
+                f.Controls.OfType(Of TextBox).First().Text = CStr(answer)
+                f.DialogResult = DialogResult.OK
+            End If
+            Return
         Next
     End Sub
 
