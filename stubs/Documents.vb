@@ -248,3 +248,36 @@ Namespace Foxtable
         End Sub
     End Module
 End Namespace
+
+''' <summary>Stand-in for Visual Basic's StrConv, whose Simplified and Traditional Chinese conversions Mono's
+''' runtime does not support: those go through Debian's Unihan variants, the others on to the runtime.</summary>
+Public Module StrConvStandIn
+    Public VariantsFile As String = "/usr/share/unicode/Unihan_Variants.txt.bz2"
+    Private _simplified, _traditional As Dictionary(Of Char, Char)
+
+    Public Function StrConv(str As String, conversion As VbStrConv, Optional localeID As Integer = 0) As String
+        If conversion <> VbStrConv.SimplifiedChinese AndAlso conversion <> VbStrConv.TraditionalChinese Then Return Strings.StrConv(str, conversion, localeID)
+        If _simplified Is Nothing Then LoadVariants()
+        Dim map = If(conversion = VbStrConv.SimplifiedChinese, _simplified, _traditional)
+        Dim c As Char
+        Return New String(str.Select(Function(ch) If(map.TryGetValue(ch, c), c, ch)).ToArray())
+    End Function
+
+    Private Sub LoadVariants()
+        _simplified = New Dictionary(Of Char, Char)
+        _traditional = New Dictionary(Of Char, Char)
+        Using s = New BZip2InputStream(IO.File.OpenRead(VariantsFile)), reader = New IO.StreamReader(s)
+            Do
+                Dim line = reader.ReadLine()
+                If line Is Nothing Then Exit Do
+                Dim f = line.Split(ControlChars.Tab)
+                If f.Length < 3 OrElse (f(1) <> "kSimplifiedVariant" AndAlso f(1) <> "kTraditionalVariant") Then Continue Do
+                Dim source = Integer.Parse(f(0).Substring(2), Globalization.NumberStyles.HexNumber)
+                Dim target = Integer.Parse(f(2).Split(" "c)(0).Substring(2).Split("<"c)(0), Globalization.NumberStyles.HexNumber)
+                If source > &HFFFF OrElse target > &HFFFF OrElse source = target Then Continue Do
+                Dim map = If(f(1) = "kSimplifiedVariant", _simplified, _traditional)
+                If Not map.ContainsKey(ChrW(source)) Then map(ChrW(source)) = ChrW(target)
+            Loop
+        End Using
+    End Sub
+End Module

@@ -68,6 +68,7 @@ Namespace Foxtable.WinForm
             _opened = True
             RefreshBound()
             Handlers.Raise(CStr(Definition.@AfterLoad), Me, f, EventArgs.Empty)
+            RefreshBound()
         End Sub
 
         Public Sub Show(Optional x As Integer = Integer.MaxValue, Optional y As Integer = Integer.MaxValue)

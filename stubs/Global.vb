@@ -39,7 +39,7 @@ Namespace Foxtable
         ''' <summary>The main window of the program.</summary>
         Public ReadOnly Property BaseMainForm As MainForm
             Get
-                If _mainForm Is Nothing Then _mainForm = New MainForm
+                If _mainForm Is Nothing OrElse _mainForm.IsDisposed Then _mainForm = New MainForm
                 Return _mainForm
             End Get
         End Property

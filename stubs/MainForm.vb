@@ -27,6 +27,16 @@ Namespace Foxtable
             _idle.Start()
         End Sub
 
+        ''' <summary>The menus outlive the window, so that a project opened again can show them.</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then
+                _idle.Stop()
+                Controls.Remove(ConfigBar.Strip)
+                MainMenuStrip.Items.Remove(ApplicationMenu.Menu)
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
+
         ''' <summary>The host calls the project's SystemIdle while the program waits for the user.</summary>
         Public Sub RaiseIdle()
             Dim m = Parts.FindMethod("SystemIdle")

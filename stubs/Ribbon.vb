@@ -135,7 +135,6 @@ Namespace Foxtable.RibbonMenu
     Public Class Tab
         Public ReadOnly Page As SWF.TabPage
         Private ReadOnly _ribbon As SWF.TabControl
-        Private _index As Integer
 
         Public Sub New(page As SWF.TabPage, ribbon As SWF.TabControl)
             Me.Page = page
@@ -165,9 +164,8 @@ Namespace Foxtable.RibbonMenu
             Set(value As Boolean)
                 If value = Visible Then Return
                 If value Then
-                    _ribbon.TabPages.Insert(Math.Min(_index, _ribbon.TabPages.Count), Page)
+                    _ribbon.TabPages.Insert(RibbonTabs.TakeWhile(Function(t) t IsNot Me).Count(Function(t) t.Visible), Page)
                 Else
-                    _index = _ribbon.TabPages.IndexOf(Page)
                     _ribbon.TabPages.Remove(Page)
                 End If
             End Set
@@ -311,9 +309,10 @@ Namespace Foxtable.RibbonMenu
                 Case "color"
                     ' A colour picker offers a few colours; choosing one calls the handler with it.
                     Dim mi As New SWF.ToolStripMenuItem
+                    Dim picked = handler
                     For Each c In {Color.Black, Color.Red, Color.Blue, Color.Green, Color.Yellow, Color.White}
                         Dim choice As New SWF.ToolStripMenuItem(c.Name) With {.Name = c.Name, .BackColor = c}
-                        AddHandler choice.Click, Sub(s, e) Raise(handler, s, Function(a) If(a = "ColorPicker", New ColorPicker With {.Color = choice.BackColor}, Nothing))
+                        AddHandler choice.Click, Sub(s, e) Raise(picked, s, Function(a) If(a = "ColorPicker", New ColorPicker With {.Color = choice.BackColor}, Nothing))
                         mi.DropDownItems.Add(choice)
                     Next
                     item = mi

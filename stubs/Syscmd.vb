@@ -17,10 +17,9 @@ Namespace Foxtable
                 Connections.Execute("", "VACUUM", Nothing)
             End Sub
 
-            ''' <summary>Ends the program.</summary>
+            ''' <summary>Ends the program: the program runs for as long as its main window is open.</summary>
             Public Shared Sub [Exit](Optional ask As Boolean = False)
                 BaseMainForm.Close()
-                SWF.Application.Exit()
             End Sub
 
             ''' <summary>A plain stand-in for the host's design menu: it shows the main window's menu.</summary>

@@ -57,7 +57,9 @@ Namespace Foxtable
             Set(value As String)
                 _filter = If(value, "")
                 Dim keyed = _dataTable.BaseTable.Columns.Contains("_Identify")
+                Dim column = _selectedColumn
                 _view.RowFilter = If(_filter = "" OrElse Not keyed, _filter, "(" & _filter & ") Or _Identify Is Null")
+                KeepColumn(column)
                 Refresh()
             End Set
         End Property
@@ -67,7 +69,9 @@ Namespace Foxtable
                 Return _view.Sort
             End Get
             Set(value As String)
+                Dim column = _selectedColumn
                 _view.Sort = value
+                KeepColumn(column)
             End Set
         End Property
 
@@ -168,7 +172,12 @@ Namespace Foxtable
                 If _grid Is Nothing Then
                     _grid = New C1.Win.C1FlexGrid.C1FlexGrid With {.DataSource = _view, .Table = Me, .AllowUserToAddRows = False}
                     AddHandler _grid.DataBindingComplete, Sub() ShowColumns()
-                    AddHandler _grid.CurrentCellChanged, Sub() If _grid.CurrentCell IsNot Nothing Then Position = _grid.CurrentCell.RowIndex
+                    AddHandler _grid.CurrentCellChanged, Sub()
+                                                             If _grid.CurrentCell Is Nothing Then Return
+                                                             Dim c = _grid.Columns(_grid.CurrentCell.ColumnIndex).DataPropertyName
+                                                             If Not c.StartsWith("_") Then _selectedColumn = c
+                                                             Position = _grid.CurrentCell.RowIndex
+                                                         End Sub
                     AddHandler _grid.CellBeginEdit, Sub(s, e)
                                                         Dim a As New RowColEventArgs With {.Table = Me, .Cancel = Not AllowEdit}
                                                         If AllowEdit Then _dataTable.Raise("PrepareEdit", a)
@@ -208,10 +217,21 @@ Namespace Foxtable
         End Sub
 
         ''' <summary>The selected column of the grid, or -1.</summary>
+        Private _selectedColumn As String
+
+        ''' <summary>The selected column stays selected when the rows are sorted or filtered.</summary>
+        Private Sub KeepColumn(column As String)
+            _selectedColumn = column
+            If _grid Is Nothing OrElse _grid.CurrentCell Is Nothing OrElse column Is Nothing Then Return
+            Dim c = _grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(x) x.DataPropertyName = column)
+            If c IsNot Nothing Then _grid.CurrentCell = _grid(c.Index, _grid.CurrentCell.RowIndex)
+        End Sub
+
         Public ReadOnly Property ColSel As Integer
             Get
-                If _grid Is Nothing OrElse _grid.CurrentCell Is Nothing Then Return -1
-                Return _grid.CurrentCell.ColumnIndex
+                Dim column = _selectedColumn
+                If _grid IsNot Nothing AndAlso _grid.CurrentCell IsNot Nothing Then column = _grid.Columns(_grid.CurrentCell.ColumnIndex).DataPropertyName
+                Return Cols.Select(Function(c) c.Name).ToList().IndexOf(column)
             End Get
         End Property
 

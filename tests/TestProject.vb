@@ -8,6 +8,7 @@ Imports Xunit
 Public Module TestProject
     <ThreadStatic> Private _answers As Queue(Of Object)
     <ThreadStatic> Private _timer As Timer
+    <ThreadStatic> Private _answered As Form
     ''' <summary>The text of every message box answered, in order.</summary>
     Public ReadOnly Messages As New List(Of String)
 
@@ -25,6 +26,7 @@ Public Module TestProject
         Foxtable.Process.Launch = False
         Messages.Clear()
         Answer()
+        _answers.Clear()
         Start.Startup(folder)
     End Sub
 
@@ -46,7 +48,8 @@ Public Module TestProject
     Private Sub AnswerOpenBox(sender As Object, e As EventArgs)
         Const Hidden = BindingFlags.NonPublic Or BindingFlags.Instance
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not f.Visible OrElse Not f.Modal Then Continue For
+            If Not f.Visible OrElse Not f.Modal OrElse f Is _answered Then Continue For
+            _answered = f
             If _answers.Count = 0 Then
                 Messages.Add("(unanswered) " & f.Text)
                 f.DialogResult = DialogResult.Cancel
@@ -66,7 +69,12 @@ Public Module TestProject
                     CType(GetType(FileDialog).GetField("openSaveButton", Hidden).GetValue(owner), Button).PerformClick()
                 End If
             Else
-                f.Controls.OfType(Of TextBox).First().Text = CStr(answer)
+                Dim boxes As New List(Of Control) From {f}
+                For i = 0 To Integer.MaxValue
+                    If i >= boxes.Count OrElse TypeOf boxes(i) Is TextBox Then Exit For
+                    boxes.AddRange(boxes(i).Controls.Cast(Of Control))
+                Next
+                boxes.OfType(Of TextBox).First().Text = CStr(answer)
                 f.DialogResult = DialogResult.OK
             End If
             Return
