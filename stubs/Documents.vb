@@ -133,7 +133,8 @@ Namespace Foxtable
         End Function
 
         Private Shared Function WithoutTones(reading As String) As String
-            Dim plain = New String(reading.Normalize(Text.NormalizationForm.FormD).Where(Function(ch) Globalization.CharUnicodeInfo.GetUnicodeCategory(ch) <> Globalization.UnicodeCategory.NonSpacingMark).ToArray())
+            ' The four tone marks go; the diaeresis of ü is part of the vowel and stays.
+            Dim plain = New String(reading.Normalize(Text.NormalizationForm.FormD).Where(Function(ch) Not ChrW(&H300) & ChrW(&H301) & ChrW(&H304) & ChrW(&H30C) Like "*" & ch & "*").ToArray())
             Return plain.Normalize(Text.NormalizationForm.FormC)
         End Function
     End Class
@@ -182,19 +183,38 @@ Namespace Foxtable
             End Using
         End Sub
 
-        ''' <summary>Serves PDFsharp the TrueType font Debian ships with the Chinese glyphs.</summary>
+        ''' <summary>Serves PDFsharp the TrueType fonts Debian ships: one with the Chinese glyphs, one with the Latin ones.</summary>
         Private Class FontResolver
             Implements PdfSharp.Fonts.IFontResolver
-            Public Shared FontFile As String = "/usr/share/fonts/truetype/droid/DroidSansFallbackFull.ttf"
 
             Public Function ResolveTypeface(familyName As String, bold As Boolean, italic As Boolean) As PdfSharp.Fonts.FontResolverInfo Implements PdfSharp.Fonts.IFontResolver.ResolveTypeface
-                Return New PdfSharp.Fonts.FontResolverInfo("Fallback")
+                Return New PdfSharp.Fonts.FontResolverInfo(familyName)
             End Function
 
             Public Function GetFont(faceName As String) As Byte() Implements PdfSharp.Fonts.IFontResolver.GetFont
-                Return IO.File.ReadAllBytes(FontFile)
+                Return IO.File.ReadAllBytes(If(faceName = "Chinese", "/usr/share/fonts/truetype/droid/DroidSansFallbackFull.ttf", "/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"))
             End Function
         End Class
+
+        ''' <summary>Draws text in runs, each in the font that has its glyphs; centred in width when width is given.</summary>
+        Private Sub Draw(g As PdfSharp.Drawing.XGraphics, text As String, size As Double, x As Double, y As Double, Optional width As Double = 0)
+            Dim runs As New List(Of Tuple(Of String, PdfSharp.Drawing.XFont))
+            Dim chinese As New PdfSharp.Drawing.XFont("Chinese", size)
+            Dim latin As New PdfSharp.Drawing.XFont("Latin", size)
+            For Each ch In text
+                Dim font = If(AscW(ch) > &H2E7F, chinese, latin)
+                If runs.Count > 0 AndAlso runs.Last().Item2 Is font Then
+                    runs(runs.Count - 1) = Tuple.Create(runs.Last().Item1 & ch, font)
+                Else
+                    runs.Add(Tuple.Create(CStr(ch), font))
+                End If
+            Next
+            If width > 0 Then x += (width - runs.Sum(Function(r) g.MeasureString(r.Item1, r.Item2).Width)) / 2
+            For Each r In runs
+                g.DrawString(r.Item1, r.Item2, PdfSharp.Drawing.XBrushes.Black, x, y + size)
+                x += g.MeasureString(r.Item1, r.Item2).Width
+            Next
+        End Sub
 
         ''' <summary>Writes the visible rows and columns with the title, subtitle and page footer of PrintInfo.</summary>
         Friend Sub SavePDF(t As Table, fileName As String)
@@ -202,8 +222,6 @@ Namespace Foxtable
             Dim info = t.PrintInfo
             Dim doc As New PdfSharp.Pdf.PdfDocument
             Dim cols = Columns(t)
-            Dim font As New PdfSharp.Drawing.XFont("Fallback", 9)
-            Dim titleFont As New PdfSharp.Drawing.XFont("Fallback", 16)
             Dim rows = t.Rows.ToList()
             Dim pages As New List(Of PdfSharp.Pdf.PdfPage)
             Dim index = 0
@@ -215,20 +233,19 @@ Namespace Foxtable
                 Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
                     Dim y = 40.0
                     If pages.Count = 1 Then
-                        If info.Title > "" Then g.DrawString(info.Title, titleFont, PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(0, y, page.Width.Point, 24), PdfSharp.Drawing.XStringFormats.TopCenter)
-                        y += 28
-                        If info.SubTitle > "" Then g.DrawString(info.SubTitle, font, PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(0, y, page.Width.Point, 14), PdfSharp.Drawing.XStringFormats.TopCenter)
-                        y += 20
+                        If info.Title > "" Then Draw(g, info.Title, 16, 0, y, page.Width.Point)
+                        If info.SubTitle > "" Then Draw(g, info.SubTitle, 9, 0, y + 24, page.Width.Point)
+                        y += 48
                     End If
                     Dim width = (page.Width.Point - 60) / Math.Max(1, cols.Count)
                     For i = 0 To cols.Count - 1
-                        g.DrawString(cols(i).Name, font, PdfSharp.Drawing.XBrushes.Black, 30 + i * width, y + 10)
+                        Draw(g, cols(i).Name, 9, 30 + i * width, y)
                     Next
                     y += 16
                     While index < rows.Count AndAlso y < page.Height.Point - 50
                         For i = 0 To cols.Count - 1
                             Dim v = rows(index)(cols(i).Name)
-                            g.DrawString(If(v Is Nothing, "", Convert.ToString(v)), font, PdfSharp.Drawing.XBrushes.Black, 30 + i * width, y + 10)
+                            Draw(g, If(v Is Nothing, "", Convert.ToString(v)), 9, 30 + i * width, y)
                         Next
                         y += 14
                         index += 1
@@ -240,7 +257,7 @@ Namespace Foxtable
                     Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(pages(i))
                         Dim h = pages(i).Height.Point
                         If info.PageFooterLine Then g.DrawLine(PdfSharp.Drawing.XPens.Black, 30, h - 36, pages(i).Width.Point - 30, h - 36)
-                        g.DrawString(info.PageFooter.Replace("[PageNo]", CStr(i + 1)).Replace("[PageCount]", CStr(pages.Count)), font, PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(0, h - 32, pages(i).Width.Point, 14), PdfSharp.Drawing.XStringFormats.TopCenter)
+                        Draw(g, info.PageFooter.Replace("[PageNo]", CStr(i + 1)).Replace("[PageCount]", CStr(pages.Count)), 9, 0, h - 32, pages(i).Width.Point)
                     End Using
                 End If
             Next
