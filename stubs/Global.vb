@@ -26,8 +26,8 @@ Namespace Foxtable
         Public ReadOnly ContextMenus As New RibbonMenu.ContextMenuCollection
         Public ReadOnly FileSys As New FileSystem
         Public ReadOnly Network As New NetworkInfo
-        Public ReadOnly ApplicationMenu As New RibbonMenu.ApplicationMenu
-        Public ReadOnly ConfigBar As New RibbonMenu.ConfigBar
+        Public ApplicationMenu As New RibbonMenu.ApplicationMenu
+        Public ConfigBar As New RibbonMenu.ConfigBar
         Public ReadOnly RibbonTabs As New List(Of RibbonMenu.Tab)
         Public ReadOnly QAT As New RibbonMenu.QuickAccessBar
         Public ProjectPath As String = ""
@@ -35,6 +35,13 @@ Namespace Foxtable
         Public TableCaptionVisible As Boolean = True
         Public MainTable As Table
         Private _mainForm As MainForm
+
+        ''' <summary>A project opened again gets a main window and menus of its own.</summary>
+        Friend Sub NewMainWindow()
+            _mainForm = Nothing
+            ApplicationMenu = New RibbonMenu.ApplicationMenu
+            ConfigBar = New RibbonMenu.ConfigBar
+        End Sub
 
         ''' <summary>The main window of the program.</summary>
         Public ReadOnly Property BaseMainForm As MainForm

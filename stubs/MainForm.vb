@@ -27,13 +27,8 @@ Namespace Foxtable
             _idle.Start()
         End Sub
 
-        ''' <summary>The menus outlive the window, so that a project opened again can show them.</summary>
         Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing Then
-                _idle.Stop()
-                Controls.Remove(ConfigBar.Strip)
-                MainMenuStrip.Items.Remove(ApplicationMenu.Menu)
-            End If
+            If disposing Then _idle.Stop()
             MyBase.Dispose(disposing)
         End Sub
 

@@ -15,8 +15,7 @@ Namespace Foxtable
             Tables.All.Clear()
             DataTables.Loaded.Clear()
             DataTables.Known.Clear()
-            BaseMainForm.TableArea.TabPages.Clear()
-            BaseMainForm.StatusBar.Items.Clear()
+            NewMainWindow()
             ProjectPath = IO.Path.GetFullPath(folder).TrimEnd("/"c) & "/"
             Dim database = ProjectPath & "Data.db"
             If Not IO.File.Exists(database) Then

@@ -80,6 +80,20 @@ Public Class ContactMemoTests
     End Sub
 
     <Fact>
+    Public Sub J5_Enter_opens_the_contact_other_keys_only_locate_it()
+        AddNode("通讯录", 2, 0, "1", "张三")
+        Forms("通讯录管理").Open()
+        Dim opened = 0
+        AddHandler Button("通讯录管理", "Btn_打开当前节点").Click, Sub() opened += 1
+        Tables("通讯录").Position = Tables("通讯录").FindRow(DataTables("通讯录").Find("节点编号 = 2"))
+        Fire(Tables("通讯录").Grid, "KeyUp", New System.Windows.Forms.KeyEventArgs(Keys.Down))
+        Assert.Equal({0, "张三"}, {CObj(opened), NavTree("通讯录树").SelectedNode.Text})
+        Fire(Tables("通讯录").Grid, "KeyUp", New System.Windows.Forms.KeyEventArgs(Keys.Enter))
+        Fire(Tables("通讯录").Grid, "CellDoubleClick", New DataGridViewCellEventArgs(0, 0))
+        Assert.Equal(2, opened)
+    End Sub
+
+    <Fact>
     Public Sub J5_a_changed_contact_turns_the_save_buttons_on()
         Forms("通讯录管理").Open()
         Assert.True(Button("通讯录管理", "Btn_保存").Enabled)
