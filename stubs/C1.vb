@@ -6,7 +6,7 @@ Namespace C1.Win.C1FlexGrid
     Public Class C1FlexGrid
         Inherits System.Windows.Forms.DataGridView
         Public Table As Foxtable.Table
-        Public ReadOnly Styles As New CellStyleCollection
+        Public ReadOnly Styles As New CellStyleCollection(Me)
         ''' <summary>Shows the totals of the table's subtotal groups below its rows.</summary>
         Public ReadOnly Footer As New System.Windows.Forms.Label With {.Dock = System.Windows.Forms.DockStyle.Bottom, .Height = 0}
 
@@ -16,11 +16,29 @@ Namespace C1.Win.C1FlexGrid
     End Class
 
     Public Class CellStyleCollection
-        Public ReadOnly EmptyArea As New CellStyle
+        Public ReadOnly EmptyArea As CellStyle
+
+        Public Sub New(grid As C1FlexGrid)
+            EmptyArea = New CellStyle(grid)
+        End Sub
     End Class
 
+    ''' <summary>The style of the grid's area below its rows.</summary>
     Public Class CellStyle
-        Public BackColor As System.Drawing.Color
+        Private ReadOnly _grid As C1FlexGrid
+
+        Public Sub New(grid As C1FlexGrid)
+            _grid = grid
+        End Sub
+
+        Public Property BackColor As System.Drawing.Color
+            Get
+                Return _grid.BackgroundColor
+            End Get
+            Set(value As System.Drawing.Color)
+                _grid.BackgroundColor = If(value = System.Drawing.Color.Transparent, System.Drawing.SystemColors.Control, value)
+            End Set
+        End Property
     End Class
 End Namespace
 
