@@ -367,12 +367,6 @@ Namespace Foxtable.WinForm
             End Get
         End Property
 
-        Public Shadows ReadOnly Property Panel2 As SplitPanel
-            Get
-                Return New SplitPanel(MyBase.Panel2)
-            End Get
-        End Property
-
         ''' <summary>The splitter's place, kept inside the container as it is now.</summary>
         Public Shadows Property SplitterDistance As Integer
             Get
@@ -619,17 +613,6 @@ Namespace Foxtable.WinForm
             Set(value As TreeNode)
                 MyBase.SelectedNode = value
             End Set
-        End Property
-
-        Public ReadOnly Property AllNodes As List(Of TreeNode)
-            Get
-                Dim all As New List(Of TreeNode)
-                For Each n In Nodes
-                    all.Add(n)
-                    all.AddRange(n.AllNodes)
-                Next
-                Return all
-            End Get
         End Property
 
         Public Sub StopRedraw()

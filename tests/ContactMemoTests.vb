@@ -8,17 +8,6 @@ Public Class ContactMemoTests
         OpenProject()
     End Sub
 
-    Private Shared Function AddNode(table As String, number As Integer, parent As Integer, type As String, name As String, Optional index As Integer = 0) As Foxtable.DataRow
-        Dim r = DataTables(table).AddNew()
-        r("节点编号") = number
-        r("父节点编号") = parent
-        r("节点类型") = type
-        r("节点名称") = name
-        r("节点索引") = index
-        r.Save()
-        Return r
-    End Function
-
     Private Shared Function NavTree(name As String) As WinForm.TreeView
         Return Forms("系统导航窗口").Controls(name)
     End Function

@@ -159,16 +159,6 @@ Public Class DataTests
         Assert.Equal(3, CInt(Functions.Execute("计算备忘录最大节点编号")))
     End Sub
 
-    Private Shared Function AddNode(table As String, number As Integer, parent As Integer, type As String, name As String) As Foxtable.DataRow
-        Dim r = DataTables(table).AddNew()
-        r("节点编号") = number
-        r("父节点编号") = parent
-        r("节点类型") = type
-        r("节点名称") = name
-        r.Save()
-        Return r
-    End Function
-
     <Fact>
     Public Sub J9_copying_a_memo_folder_copies_its_subtree_and_content()
         AddNode("备忘录", 2, 0, "0", "旧文件夹")

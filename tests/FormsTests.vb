@@ -18,14 +18,6 @@ Public Class FormsTests
         Return Function() n
     End Function
 
-    Private Shared Sub AddRow(table As String, ParamArray values() As Object)
-        Dim r = DataTables(table).AddNew()
-        For i = 0 To values.Length - 1 Step 2
-            r(CStr(values(i))) = values(i + 1)
-        Next
-        r.Save()
-    End Sub
-
     Private Shared Sub UseTable(name As String)
         Fire(Tables(name).Grid, "Enter")
     End Sub

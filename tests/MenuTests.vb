@@ -32,14 +32,6 @@ Public Class MenuTests
         Fire(g, "Enter")
     End Sub
 
-    Private Shared Sub AddRow(table As String, ParamArray values() As Object)
-        Dim r = DataTables(table).AddNew()
-        For i = 0 To values.Length - 1 Step 2
-            r(CStr(values(i))) = values(i + 1)
-        Next
-        r.Save()
-    End Sub
-
     Private Shared Function Memo() As RichTextBox
         Return Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
     End Function

@@ -81,6 +81,27 @@ Public Module TestProject
         Next
     End Sub
 
+    ''' <summary>Adds a node of the contact or memo tree and saves it.</summary>
+    Public Function AddNode(table As String, number As Integer, parent As Integer, type As String, name As String, Optional index As Integer = 0) As Foxtable.DataRow
+        Dim r = DataTables(table).AddNew()
+        r("节点编号") = number
+        r("父节点编号") = parent
+        r("节点类型") = type
+        r("节点名称") = name
+        r("节点索引") = index
+        r.Save()
+        Return r
+    End Function
+
+    ''' <summary>Adds a row with the given column and value pairs and saves it.</summary>
+    Public Sub AddRow(table As String, ParamArray values() As Object)
+        Dim r = DataTables(table).AddNew()
+        For i = 0 To values.Length - 1 Step 2
+            r(CStr(values(i))) = values(i + 1)
+        Next
+        r.Save()
+    End Sub
+
     ''' <summary>A row of the project's database, read back with SQL.</summary>
     Public Function Query(sql As String) As Foxtable.DataTable
         Return New SQLCommand With {.CommandText = sql}.ExecuteReader()
