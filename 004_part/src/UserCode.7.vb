@@ -167,6 +167,7 @@ Partial Public Module UserCode
         ' Unsaved edits are discarded, the table locked and the edit flag reset to 0 before the
         ' form closes.
         OO_00oOO.DataTables(TableName).RejectChanges()
+        OO_00oOO.DataTables("账户名称").RejectChanges()
         OO_00oOO.Tables(TableName).AllowEdit = False
         OO_00oOO.Vars("g_EditFlag") = 0
         e.Form.Close()

@@ -396,7 +396,7 @@ Module UserCode
         strSysDate = Format(Date.Today, "yyyyMMdd")
         strLogFileName = ProjectPath & "Log\" & strSysDate & ".txt"
 
-        strFileAllText = "[" & Format(Date.Now, "yyyy年MM月dd日 hh:mm:ss") & "]"
+        strFileAllText = "[" & Format(Date.Now, "yyyy年MM月dd日 HH:mm:ss") & "]"
 
         ' Codes 0 to 4 run from information to severe error.
         Select Case nInfoType
