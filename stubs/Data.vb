@@ -362,6 +362,8 @@ Namespace Foxtable
             End If
             Dim t = DataTable.Quote(DataTable.Name)
             Dim cols = BaseRow.Table.Columns.Cast(Of DataColumn).Where(Function(c) c.ColumnName <> "_Identify").ToList()
+            ' A modified row writes only the columns that changed, so that what SQL wrote meanwhile stays.
+            If state = System.Data.DataRowState.Modified Then cols = cols.Where(Function(c) Not Equals(BaseRow(c, DataRowVersion.Original), BaseRow(c))).ToList()
             Dim args As New Dictionary(Of String, Object)
             For i = 0 To cols.Count - 1
                 If state <> System.Data.DataRowState.Deleted Then args("@p" & i) = BaseRow(cols(i))
@@ -377,7 +379,7 @@ Namespace Foxtable
                     End If
                 Case System.Data.DataRowState.Modified
                     args("@id") = BaseRow("_Identify")
-                    Connections.Execute(DataTable.ConnectionName, "UPDATE " & t & " SET " & String.Join(",", cols.Select(Function(c, i) DataTable.Quote(c.ColumnName) & " = @p" & i)) & " WHERE _Identify = @id", args)
+                    If cols.Count > 0 Then Connections.Execute(DataTable.ConnectionName, "UPDATE " & t & " SET " & String.Join(",", cols.Select(Function(c, i) DataTable.Quote(c.ColumnName) & " = @p" & i)) & " WHERE _Identify = @id", args)
                 Case System.Data.DataRowState.Deleted
                     args("@id") = BaseRow("_Identify", DataRowVersion.Original)
                     Connections.Execute(DataTable.ConnectionName, "DELETE FROM " & t & " WHERE _Identify = @id", args)
@@ -393,14 +395,12 @@ Namespace Foxtable
             Tables.Refresh(DataTable)
         End Sub
 
-        ''' <summary>Writes a binary column of this row from the database into a file; False when it is empty.</summary>
+        ''' <summary>Writes a binary column of this row from the database into a file, an empty file when the column is empty; False then.</summary>
         Public Function SQLLoadFile(column As String, fileName As String) As Boolean
             Dim found = Connections.Query(DataTable.ConnectionName, "SELECT " & DataTable.Quote(column) & " FROM " & DataTable.Quote(DataTable.Name) & " WHERE _Identify = @id", New Dictionary(Of String, Object) From {{"@id", BaseRow("_Identify")}})
-            If found.Rows.Count = 0 OrElse found.Rows(0).IsNull(0) Then Return False
-            Dim bytes = TryCast(found.Rows(0)(0), Byte())
-            If bytes Is Nothing OrElse bytes.Length = 0 Then Return False
-            IO.File.WriteAllBytes(fileName, bytes)
-            Return True
+            Dim bytes = If(found.Rows.Count = 0, Nothing, TryCast(found.Rows(0)(0), Byte()))
+            IO.File.WriteAllBytes(fileName, If(bytes, New Byte() {}))
+            Return bytes IsNot Nothing AndAlso bytes.Length > 0
         End Function
 
         ''' <summary>Stores a file into a binary column of this row in the database.</summary>
@@ -548,10 +548,13 @@ Namespace Foxtable
             BaseMainForm.AddTable(Tables(name))
         End Sub
 
-        ''' <summary>Unloads the tables named, separated by "|".</summary>
+        ''' <summary>Unloads the tables named, separated by "|"; their grids leave the main window.</summary>
         Public Sub Unload(names As String)
             For Each n In names.Split("|"c)
                 Loaded.Remove(Item(n))
+                If Tables(n) Is Nothing Then Continue For
+                BaseMainForm.TableArea.TabPages.RemoveByKey(n)
+                Tables.All.Remove(Tables(n))
             Next
         End Sub
 

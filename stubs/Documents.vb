@@ -196,8 +196,9 @@ Namespace Foxtable
             End Function
         End Class
 
-        ''' <summary>Draws text in runs, each in the font that has its glyphs; centred in width when width is given.</summary>
-        Private Sub Draw(g As PdfSharp.Drawing.XGraphics, text As String, size As Double, x As Double, y As Double, Optional width As Double = 0)
+        ''' <summary>Draws text in runs, each in the font that has its glyphs; centred in width when width is given,
+        ''' at a smaller size when it is wider than fit.</summary>
+        Private Sub Draw(g As PdfSharp.Drawing.XGraphics, text As String, size As Double, x As Double, y As Double, Optional width As Double = 0, Optional fit As Double = 0)
             Dim runs As New List(Of Tuple(Of String, PdfSharp.Drawing.XFont))
             Dim chinese As New PdfSharp.Drawing.XFont("Chinese", size)
             Dim latin As New PdfSharp.Drawing.XFont("Latin", size)
@@ -209,7 +210,12 @@ Namespace Foxtable
                     runs.Add(Tuple.Create(CStr(ch), font))
                 End If
             Next
-            If width > 0 Then x += (width - runs.Sum(Function(r) g.MeasureString(r.Item1, r.Item2).Width)) / 2
+            Dim total = runs.Sum(Function(r) g.MeasureString(r.Item1, r.Item2).Width)
+            If fit > 0 AndAlso total > fit Then
+                Draw(g, text, size * fit / total, x, y)
+                Return
+            End If
+            If width > 0 Then x += (width - total) / 2
             For Each r In runs
                 g.DrawString(r.Item1, r.Item2, PdfSharp.Drawing.XBrushes.Black, x, y + size)
                 x += g.MeasureString(r.Item1, r.Item2).Width
@@ -245,7 +251,8 @@ Namespace Foxtable
                     While index < rows.Count AndAlso y < page.Height.Point - 50
                         For i = 0 To cols.Count - 1
                             Dim v = rows(index)(cols(i).Name)
-                            Draw(g, If(v Is Nothing, "", Convert.ToString(v)), 9, 30 + i * width, y)
+                            ' A cell shows in its column's format, as in the grid, smaller where it would run into the next.
+                            Draw(g, Format(v, CStr(t.DataTable.BaseTable.Columns(cols(i).Name).ExtendedProperties("Format"))), 9, 30 + i * width, y, fit:=width - 4)
                         Next
                         y += 14
                         index += 1

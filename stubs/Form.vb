@@ -66,6 +66,9 @@ Namespace Foxtable.WinForm
             End If
             f.Show()
             _opened = True
+            For Each t In _controls.Values.OfType(Of Table)()
+                t.TakeGrid()
+            Next
             RefreshBound()
             Handlers.Raise(CStr(Definition.@AfterLoad), Me, f, EventArgs.Empty)
             RefreshBound()

@@ -32,7 +32,6 @@ Namespace Foxtable
         Public ReadOnly QAT As New RibbonMenu.QuickAccessBar
         Public ProjectPath As String = ""
         Public VisualStyle As VisualStyleEnum = VisualStyleEnum.Office2007Silver
-        Public TableCaptionVisible As Boolean = True
         Public MainTable As Table
         Private _mainForm As MainForm
 
@@ -49,6 +48,16 @@ Namespace Foxtable
                 If _mainForm Is Nothing OrElse _mainForm.IsDisposed Then _mainForm = New MainForm
                 Return _mainForm
             End Get
+        End Property
+
+        ''' <summary>Whether the main window shows the captions of its tables.</summary>
+        Public Property TableCaptionVisible As Boolean
+            Get
+                Return BaseMainForm.CaptionVisible
+            End Get
+            Set(value As Boolean)
+                BaseMainForm.CaptionVisible = value
+            End Set
         End Property
 
         Public Property ApplicationTitle As String
@@ -144,9 +153,9 @@ Namespace Foxtable
             Dim folder = IO.Path.GetDirectoryName(fileName)
             If folder > "" Then IO.Directory.CreateDirectory(folder)
             If append Then
-                IO.File.AppendAllText(fileName, text, If(encoding, System.Text.Encoding.UTF8))
+                IO.File.AppendAllText(fileName, text, If(encoding, New System.Text.UTF8Encoding(False)))
             Else
-                IO.File.WriteAllText(fileName, text, If(encoding, System.Text.Encoding.UTF8))
+                IO.File.WriteAllText(fileName, text, If(encoding, New System.Text.UTF8Encoding(False)))
             End If
         End Sub
     End Class

@@ -27,6 +27,19 @@ Namespace Foxtable
             _idle.Start()
         End Sub
 
+        ''' <summary>The program ends with its main window: the cell being edited is committed and every loaded
+        ''' table saves its changed rows, each through DataRow.Save as a save from code does.</summary>
+        Protected Overrides Sub OnFormClosing(e As SWF.FormClosingEventArgs)
+            MyBase.OnFormClosing(e)
+            If e.Cancel Then Return
+            For Each t In Tables
+                t.Grid.EndEdit()
+            Next
+            For Each t In DataTables
+                t.Save()
+            Next
+        End Sub
+
         Protected Overrides Sub Dispose(disposing As Boolean)
             If disposing Then _idle.Stop()
             MyBase.Dispose(disposing)
@@ -37,6 +50,18 @@ Namespace Foxtable
             Dim m = Parts.FindMethod("SystemIdle")
             If m IsNot Nothing Then Parts.Invoke(m)
         End Sub
+
+        ''' <summary>Whether the table area shows each table's caption, its page's tab; hidden tabs take no room.</summary>
+        Public Property CaptionVisible As Boolean
+            Get
+                Return TableArea.SizeMode <> SWF.TabSizeMode.Fixed
+            End Get
+            Set(value As Boolean)
+                TableArea.SizeMode = If(value, SWF.TabSizeMode.Normal, SWF.TabSizeMode.Fixed)
+                TableArea.Appearance = If(value, SWF.TabAppearance.Normal, SWF.TabAppearance.FlatButtons)
+                If Not value Then TableArea.ItemSize = New Drawing.Size(0, 1)
+            End Set
+        End Property
 
         ''' <summary>Shows a table's grid in the table area.</summary>
         Friend Sub AddTable(t As Table)

@@ -273,6 +273,8 @@ Namespace Foxtable.RibbonMenu
             For Each m In x.<contextmenu>
                 ContextMenus.All.Add(MakeMenu(m))
             Next
+            ' The tab selected at start runs its handler as a click on it does.
+            If main.Ribbon.SelectedTab IsNot Nothing Then TabSelected(main.Ribbon, New SWF.TabControlEventArgs(main.Ribbon.SelectedTab, main.Ribbon.SelectedIndex, SWF.TabControlAction.Selected))
         End Sub
 
         ''' <summary>A ribbon tab being selected calls its handler.</summary>

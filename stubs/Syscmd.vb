@@ -32,7 +32,7 @@ Namespace Foxtable
             Public Shared Sub Cut()
                 Copy()
                 Dim t = CurrentTable
-                If t IsNot Nothing AndAlso t.Current IsNot Nothing AndAlso t.ColSel >= 0 Then t.Current(t.ColSel) = Nothing
+                If t IsNot Nothing AndAlso t.Current IsNot Nothing AndAlso t.ColSel >= 0 AndAlso Not t.Current.Locked Then t.Current(t.ColSel) = Nothing
             End Sub
 
             Public Shared Sub Copy()
@@ -42,7 +42,7 @@ Namespace Foxtable
 
             Public Shared Sub Paste()
                 Dim t = CurrentTable
-                If t IsNot Nothing AndAlso t.Current IsNot Nothing AndAlso t.ColSel >= 0 AndAlso SWF.Clipboard.ContainsText() Then t.Current(t.ColSel) = SWF.Clipboard.GetText().Trim()
+                If t IsNot Nothing AndAlso t.Current IsNot Nothing AndAlso t.ColSel >= 0 AndAlso Not t.Current.Locked AndAlso SWF.Clipboard.ContainsText() Then t.Current(t.ColSel) = SWF.Clipboard.GetText().Trim()
             End Sub
         End Class
 
@@ -51,12 +51,21 @@ Namespace Foxtable
                 CurrentTable.AddNew()
             End Sub
 
+            ''' <summary>Inserts a new row before the selected one and selects it.</summary>
             Public Shared Sub Insert()
-                CurrentTable.AddNew()
+                Dim t = CurrentTable
+                If t.Current Is Nothing Then
+                    t.AddNew()
+                    Return
+                End If
+                Dim rows = t.DataTable.BaseTable.Rows
+                Dim r = t.DataTable.BaseTable.NewRow()
+                rows.InsertAt(r, rows.IndexOf(t.Current.DataRow.BaseRow))
+                t.Position = t.FindRow(t.DataTable.Wrap(r))
             End Sub
 
             Public Shared Sub Delete()
-                If CurrentTable.Current IsNot Nothing Then CurrentTable.Current.Delete()
+                If CurrentTable.Current IsNot Nothing AndAlso Not CurrentTable.Current.Locked Then CurrentTable.Current.Delete()
             End Sub
 
             Public Shared Sub Lock()
@@ -218,11 +227,22 @@ Namespace Foxtable
             End Sub
 
             Public Shared Sub [Like]()
-                Text("?", False)
+                Matching(False)
             End Sub
 
             Public Shared Sub NotLike()
-                Text("?", True)
+                Matching(True)
+            End Sub
+
+            ''' <summary>类似 and 不类似: the user's text is the pattern, with its * and ?; the filter lists the values that match it.</summary>
+            Private Shared Sub Matching(negate As Boolean)
+                Dim c = Column()
+                If c Is Nothing Then Return
+                Dim pattern = AskValue(False, "请输入文字:")
+                If pattern Is Nothing Then Return
+                Dim values = CurrentTable.DataTable.DataRows.Select(Function(r) CStr(r(c.Name) & "")).Distinct().Where(Function(v) v Like CStr(pattern))
+                Dim condition = "[" & c.Name & "] In (" & String.Join(", ", values.Select(Function(v) Literal(v)).DefaultIfEmpty("Null")) & ")"
+                Apply(If(negate, "Not (" & condition & ") Or [" & c.Name & "] Is Null", condition))
             End Sub
 
             ''' <summary>Rows whose date lies in the same period as the selected cell's.</summary>
@@ -238,7 +258,7 @@ Namespace Foxtable
             End Sub
 
             Public Shared Sub SameQuarter()
-                SamePeriod(Function(d) New Date(d.Year, (d.Month - 1) \ 3 * 3 + 1, 1), Function(d) d.AddMonths(3))
+                SamePeriod(Function(d) New Date(d.Year, ((d.Month - 1) \ 3) * 3 + 1, 1), Function(d) d.AddMonths(3))
             End Sub
 
             Public Shared Sub SameMonth()

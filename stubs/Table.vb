@@ -152,12 +152,17 @@ Namespace Foxtable
             If _grid IsNot Nothing Then _grid.ResumeLayout()
         End Sub
 
-        ''' <summary>Shows the named columns at the given widths ("name|width|name|width") and hides the others.</summary>
+        ''' <summary>The columns SetColVisibleWidth named, in its order.</summary>
+        Private _order As New List(Of String)
+
+        ''' <summary>Shows the named columns in the given order at the given widths ("name|width|name|width") and hides the others.</summary>
         Public Sub SetColVisibleWidth(spec As String)
             Dim parts = spec.Split("|"c)
             Dim widths As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+            _order.Clear()
             For i = 0 To parts.Length - 2 Step 2
                 widths(parts(i)) = CInt(Val(parts(i + 1)))
+                _order.Add(parts(i))
             Next
             For Each c As DataColumn In _dataTable.BaseTable.Columns
                 Dim col = Cols(c.ColumnName)
@@ -179,10 +184,16 @@ Namespace Foxtable
                                                              Position = _grid.CurrentCell.RowIndex
                                                          End Sub
                     AddHandler _grid.CellBeginEdit, Sub(s, e)
-                                                        Dim a As New RowColEventArgs With {.Table = Me, .Cancel = Not AllowEdit}
-                                                        If AllowEdit Then _dataTable.Raise("PrepareEdit", a)
+                                                        ' The table, a read-only column or a locked row refuses the edit; else PrepareEdit may.
+                                                        Dim row = RowAt(e.RowIndex)
+                                                        Dim column = _grid.Columns(e.ColumnIndex).DataPropertyName
+                                                        Dim a As New RowColEventArgs With {.Table = Me, .Cancel = Not AllowEdit OrElse Not Cols(column).AllowEdit OrElse row.Locked}
+                                                        If Not a.Cancel Then _dataTable.Raise("PrepareEdit", a)
                                                         e.Cancel = a.Cancel
+                                                        If Not e.Cancel Then _editing = Tuple.Create(row.DataRow, column, row(column))
                                                     End Sub
+                    AddHandler _grid.CellEndEdit, Sub() CommitCell()
+                    AddHandler _grid.CellFormatting, Sub(s, e) e.CellStyle.Format = CStr(_dataTable.BaseTable.Columns(_grid.Columns(e.ColumnIndex).DataPropertyName).ExtendedProperties("Format"))
                     AddHandler _grid.Enter, Sub() LastUsed = Me
                     AddHandler _grid.CellClick, Sub()
                                                     LastUsed = Me
@@ -196,6 +207,22 @@ Namespace Foxtable
             End Get
         End Property
 
+        ''' <summary>The row, column and value of the cell being edited in the grid.</summary>
+        Private _editing As Tuple(Of DataRow, String, Object)
+
+        ''' <summary>A value typed in the grid is set again through its row, as code sets one, so that the table's
+        ''' DataColChanging and DataColChanged are raised.</summary>
+        Private Sub CommitCell()
+            Dim edit = _editing
+            _editing = Nothing
+            If edit Is Nothing Then Return
+            edit.Item1.BaseRow.EndEdit()
+            Dim value = edit.Item1(edit.Item2)
+            If Equals(value, edit.Item3) Then Return
+            edit.Item1.BaseRow(edit.Item2) = If(edit.Item3, DBNull.Value)
+            edit.Item1(edit.Item2) = value
+        End Sub
+
         ''' <summary>The project's and the table's BeforeShowContextMenu come first; either may cancel the grid's menu.</summary>
         Private Sub ShowContextMenu(at As Drawing.Point)
             Dim e As New BeforeShowContextMenuEventArgs
@@ -204,7 +231,8 @@ Namespace Foxtable
             If Not e.Cancel AndAlso ContextMenus("表格编辑菜单") IsNot Nothing Then ContextMenus("表格编辑菜单").Show(_grid, at.X, at.Y)
         End Sub
 
-        ''' <summary>Shows the grid's columns as set: system columns hidden, the others at their visibility and width.</summary>
+        ''' <summary>Shows the grid's columns as set: system columns hidden, the others at their visibility and width,
+        ''' those SetColVisibleWidth named first and in its order.</summary>
         Private Sub ShowColumns()
             If _grid Is Nothing Then Return
             For Each c As DataGridViewColumn In _grid.Columns
@@ -213,6 +241,18 @@ Namespace Foxtable
                     c.Visible = ColumnSettings(c.DataPropertyName).Visible
                     c.Width = ColumnSettings(c.DataPropertyName).Width
                 End If
+            Next
+            ' Mono orders columns of the same DisplayIndex by Index: the columns are put in order, then shown so.
+            Dim place = 0
+            For Each column In _order
+                Dim named = _grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.DataPropertyName = column)
+                If named Is Nothing Then Continue For
+                _grid.Columns.Remove(named)
+                _grid.Columns.Insert(place, named)
+                place += 1
+            Next
+            For Each c As DataGridViewColumn In _grid.Columns
+                c.DisplayIndex = c.Index
             Next
         End Sub
 
@@ -333,6 +373,13 @@ Namespace Foxtable
         Public Function IsNull(column As Object) As Boolean
             Return DataRow.IsNull(ColumnName(column))
         End Function
+
+        ''' <summary>Locked with the 锁定行 command: the row refuses edits, deletion, cutting and pasting.</summary>
+        Friend ReadOnly Property Locked As Boolean
+            Get
+                Return DataRow.BaseRow.Table.Columns.Contains("_Locked") AndAlso Equals(DataRow("_Locked"), True)
+            End Get
+        End Property
 
         Public Sub Save()
             DataRow.Save()

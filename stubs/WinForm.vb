@@ -90,6 +90,8 @@ Namespace Foxtable.WinForm
         Inherits SWF.TextBox
         Implements Control
         Public FormatString As String
+        ''' <summary>The value shown from the row or written to it last.</summary>
+        Private _shown As Object
 
         Public ReadOnly Property BaseControl As SWF.Control Implements Control.BaseControl
             Get
@@ -118,16 +120,26 @@ Namespace Foxtable.WinForm
 
         Public Sub WriteValue()
             WriteBound(Me, Value)
+            _shown = Value
         End Sub
 
         Friend Sub ShowBound()
             Value = BoundValue(Me)
+            _shown = Value
+        End Sub
+
+        ''' <summary>What the user changed goes into the current row when the control is left.</summary>
+        Protected Overrides Sub OnValidated(e As EventArgs)
+            If Not Equals(Value, _shown) Then WriteValue()
+            MyBase.OnValidated(e)
         End Sub
     End Class
 
     Public Class ComboBox
         Inherits SWF.ComboBox
         Implements Control
+        ''' <summary>The value shown from the row or written to it last.</summary>
+        Private _shown As Object
 
         Public ReadOnly Property BaseControl As SWF.Control Implements Control.BaseControl
             Get
@@ -179,10 +191,18 @@ Namespace Foxtable.WinForm
 
         Public Sub WriteValue()
             WriteBound(Me, Value)
+            _shown = Value
         End Sub
 
         Friend Sub ShowBound()
             Value = BoundValue(Me)
+            _shown = Value
+        End Sub
+
+        ''' <summary>What the user changed goes into the current row when the control is left.</summary>
+        Protected Overrides Sub OnValidated(e As EventArgs)
+            If Not Equals(Value, _shown) Then WriteValue()
+            MyBase.OnValidated(e)
         End Sub
     End Class
 
@@ -210,6 +230,8 @@ Namespace Foxtable.WinForm
         Inherits SWF.DateTimePicker
         Implements Control
         Private _empty As Boolean = True
+        ''' <summary>The value shown from the row or written to it last.</summary>
+        Private _shown As Object
 
         Public ReadOnly Property BaseControl As SWF.Control Implements Control.BaseControl
             Get
@@ -244,10 +266,18 @@ Namespace Foxtable.WinForm
 
         Public Sub WriteValue()
             WriteBound(Me, Value)
+            _shown = Value
         End Sub
 
         Friend Sub ShowBound()
             Value = BoundValue(Me)
+            _shown = Value
+        End Sub
+
+        ''' <summary>What the user changed goes into the current row when the control is left.</summary>
+        Protected Overrides Sub OnValidated(e As EventArgs)
+            If Not Equals(Value, _shown) Then WriteValue()
+            MyBase.OnValidated(e)
         End Sub
     End Class
 
@@ -951,15 +981,18 @@ Namespace Foxtable.WinForm
             End Get
             Set(value As Foxtable.Table)
                 _table = value
-                Controls.Clear()
-                value.Grid.Dock = SWF.DockStyle.Fill
-                Controls.Add(value.Grid)
             End Set
         End Property
 
+        ''' <summary>The grid, which the main window shows otherwise, comes into the control while its form is open.</summary>
+        Friend Sub TakeGrid()
+            _table.Grid.Dock = SWF.DockStyle.Fill
+            Controls.Add(_table.Grid)
+        End Sub
+
         ''' <summary>The grid outlives the form: it goes back to the main window.</summary>
         Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing AndAlso _table IsNot Nothing Then
+            If disposing AndAlso _table IsNot Nothing AndAlso _table.Grid.Parent Is Me Then
                 Controls.Remove(_table.Grid)
                 BaseMainForm.ShowTable(_table)
             End If

@@ -203,8 +203,10 @@ Public Class ContactMemoTests
 
     <Fact>
     Public Sub J29_navigation_buttons_and_the_test_page()
-        Button("系统导航窗口", "Btn_家庭成员").PerformClick()
-        Assert.True(Forms("家庭成员").Opened)
+        For Each f In {"家庭成员", "收入支出流水账", "历史收支统计分析"}
+            Button("系统导航窗口", "Btn_" & f).PerformClick()
+            Assert.True(Forms(f).Opened, f)
+        Next
         Dim tab As WinForm.TabControl = Forms("系统导航窗口").Controls("Tab_功能页面")
         Button("系统导航窗口", "Btn_系统测试").PerformClick()
         Assert.Equal(4, tab.TabPages.Count)
@@ -220,46 +222,55 @@ Public Class ContactMemoTests
 
     <Fact>
     Public Sub J30_contact_form_loads_columns_provinces_cities_and_postal_code()
-        Dim cmd As New SQLCommand With {.CommandText = "Insert Into {行政区域} ([省], [县市], [邮编]) Values ('浙江', '杭州', '310000'), ('浙江', '宁波', '315000'), ('北京', '北京', '100000'), ('西藏', '', '')"}
-        cmd.ExecuteReader()
         AddNode("通讯录", 2, 0, "1", "张三")
         Forms("通讯录管理").Open()
         Assert.False(Tables("通讯录").Cols("备注").Visible)
         Assert.Equal(100, Tables("通讯录").Cols("手机").Width)
+        Dim shown = Tables("通讯录").Grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex)
+        Assert.Equal({"节点类型", "节点名称", "手机", "电话", "单位名", "电子邮件"}, shown.Select(Function(c) c.DataPropertyName).ToArray())
         Dim f = Forms("通讯录管理")
-        Fire(f.Controls("Comb_家庭地址省"), "Enter")
-        Assert.Equal("浙江|北京|西藏", f.Controls("Comb_公司地址省").ComboList)
-        f.Controls("Comb_家庭地址省").Value = "浙江"
+        Tables("通讯录").Position = Tables("通讯录").FindRow(DataTables("通讯录").Find("节点编号 = 2"))
+        Dim province As WinForm.ComboBox = f.Controls("Comb_家庭地址省")
+        Fire(province, "Enter")
+        Assert.Equal(31, f.Controls("Comb_公司地址省").Items.Count)
+        province.SelectedIndex = province.Items.IndexOf("浙江省")
+        Fire(province, "Validated")
         Dim city As WinForm.ComboBox = f.Controls("Comb_家庭地址市")
         Fire(city, "Enter")
-        Assert.Equal("杭州|宁波", city.ComboList)
-        Tables("通讯录").Position = Tables("通讯录").FindRow(DataTables("通讯录").Find("节点编号 = 2"))
+        Assert.Equal("杭州市", city.ComboList)
         f.Controls("Txt_家庭地址邮政编码").Value = Nothing
-        city.SelectedIndex = 1
-        Assert.Equal("315000", f.Controls("Txt_家庭地址邮政编码").Value)
-        Assert.Equal("315000", Tables("通讯录").Current("家庭地址邮政编码"))
-        f.Controls("Comb_家庭地址省").Value = "西藏"
+        city.SelectedIndex = 0
+        Fire(city, "Validated")
+        Assert.Equal("310000", f.Controls("Txt_家庭地址邮政编码").Value)
+        Assert.Equal({"浙江省", "杭州市", "310000"}, {"家庭地址省", "家庭地址市", "家庭地址邮政编码"}.Select(Function(c) Tables("通讯录").Current(c)).ToArray())
+        province.Value = "无此省"
         Fire(city, "Enter")
         Assert.Equal("", city.ComboList)
     End Sub
 
     <Fact>
     Public Sub J30_nation_company_and_lunar_birthday()
-        Dim cmd As New SQLCommand With {.CommandText = "Insert Into {民族表} ([序号], [民族名称]) Values (2, '蒙古族'), (1, '汉族'); Insert Into {公司信息} ([单位名], [单位电话]) Values ('某公司', '0571-1234')"}
-        cmd.ExecuteReader()
+        Query("Insert Into {公司信息} ([单位名], [单位电话]) Values ('某公司', '0571-1234')")
         AddNode("通讯录", 2, 0, "1", "张三")
         Forms("通讯录管理").Open()
         Dim f = Forms("通讯录管理")
-        Fire(f.Controls("Comb_民族"), "Enter")
-        Assert.Equal("汉族|蒙古族", f.Controls("Comb_民族").ComboList)
         ClickRow("通讯录", Tables("通讯录").FindRow(DataTables("通讯录").Find("节点编号 = 2")))
+        Dim nation As WinForm.ComboBox = f.Controls("Comb_民族")
+        Fire(nation, "Enter")
+        Assert.Equal(56, nation.Items.Count)
+        Assert.StartsWith("汉族|蒙古族|回族|藏族", nation.ComboList)
+        nation.SelectedIndex = 2
+        Fire(nation, "Validated")
+        Assert.Equal("回族", Tables("通讯录").Current("民族"))
         Dim company As WinForm.ComboBox = f.Controls("Comb_单位")
         Fire(company, "Enter")
         company.SelectedIndex = 0
         Assert.Equal("0571-1234", Tables("通讯录").Current("单位电话"))
         f.Controls("ChkBox_闰月").Checked = True
         f.Controls("Txt_农历生日").Value = New Date(2023, 2, 1)
+        Fire(f.Controls("Txt_农历生日"), "Validated")
         Assert.Equal(New Date(2023, 3, 22), Tables("通讯录").Current("生日"))
+        Assert.Equal(New Date(2023, 2, 1), Tables("通讯录").Current("农历生日"))
     End Sub
 
     <Fact>

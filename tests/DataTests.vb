@@ -64,6 +64,18 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub J1_an_account_renamed_in_the_grid_stays_renamed_when_a_loaded_entry_is_saved()
+        AddAccount("工资卡", 1000)
+        AddEntry(0, "工资卡", "", 50, 0)
+        Assert.True(TypeInto("账户名称", 0, "账户名称", "招行卡"))
+        Assert.Equal("招行卡", Query("Select [账户名称] From {流水账}").DataRows(0)("账户名称"))
+        TypeInto("流水账", 0, "备注", "加班")
+        DataTables("流水账").Save()
+        Assert.Equal("招行卡", Query("Select [账户名称] From {流水账}").DataRows(0)("账户名称"))
+        Assert.Equal("加班", Query("Select [备注] From {流水账}").DataRows(0)("备注"))
+    End Sub
+
+    <Fact>
     Public Sub J2_renaming_a_type_renames_only_entries_of_its_base_type()
         Dim t = DataTables("收入支出类型").AddNew()
         t("收入支出类型") = "工资"
@@ -181,6 +193,18 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub J9_memos_without_content_are_copied_empty()
+        AddNode("备忘录", 2, 0, "0", "文件夹")
+        AddNode("备忘录", 3, 2, "1", "空便条一")
+        AddNode("备忘录", 4, 2, "1", "空便条二")
+        AddNode("备忘录", 5, 0, "0", "目标")
+        Functions.Execute("复制备忘录子节点", 2, 5, New WinForm.TreeView().Nodes.Add("5", "目标", ""))
+        Dim copies = Query("Select * From {备忘录} Where [父节点编号] = 5").DataRows
+        Assert.Equal(2, copies.Count)
+        Assert.All(copies, Sub(c) Assert.True(c.IsNull("备忘录内容") OrElse CType(c("备忘录内容"), Byte()).Length = 0))
+    End Sub
+
+    <Fact>
     Public Sub J9_copying_a_contact_folder_numbers_the_copies_anew()
         AddNode("通讯录", 2, 0, "0", "朋友")
         AddNode("通讯录", 3, 2, "1", "张三")
@@ -235,11 +259,15 @@ Public Class DataTests
         IO.File.Copy(ProjectPath & "Data.db", file)
         Assert.True(CBool(Functions.Execute("连接Access数据库文件", "其他库", file, "")))
         Assert.True(Connections.Contains("其他库"))
+        DataTables.Load("公司信息")
+        DataTables("公司信息").ChangeConnection("其他库")
         Dim cmd As New SQLCommand With {.ConnectionName = "其他库", .CommandText = "Select * From {通讯录}"}
         Assert.Equal(2, cmd.ExecuteReader().DataRows.Count)
         Answer(DialogResult.OK)
         Functions.Execute("系统_关闭数据源", "其他库")
         Assert.False(Connections.Contains("其他库"))
+        Assert.False(DataTables.Contains("公司信息"))
+        Assert.False(BaseMainForm.TableArea.TabPages.ContainsKey("公司信息"))
     End Sub
 
     <Fact>
@@ -274,5 +302,7 @@ Public Class DataTests
         Assert.Contains("[严重错误]", log)
         Assert.Contains("第一条", log)
         Assert.True(log.IndexOf("第一条") < log.IndexOf("第二条"))
+        Dim written = Date.ParseExact(log.Substring(1, 20), "yyyy年MM月dd日 HH:mm:ss", Nothing)
+        Assert.InRange((Date.Now - written).TotalMinutes, 0, 1)
     End Sub
 End Class

@@ -57,6 +57,15 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub J34_what_is_typed_into_the_form_reaches_the_new_account()
+        Forms("账户管理").Open()
+        Ctl("账户管理", "Btn_增加").PerformClick()
+        Ctl("账户管理", "Txt_账户名称").Text = "钱包"
+        Fire(Ctl("账户管理", "Txt_账户名称"), "Validated")
+        Assert.Equal("钱包", Tables("账户名称").Current("账户名称"))
+    End Sub
+
+    <Fact>
     Public Sub J1_double_clicking_an_account_clicks_the_edit_button_while_the_form_is_open()
         AddRow("账户名称", "账户名称", "钱包")
         Forms("账户管理").Open()
@@ -167,8 +176,10 @@ Public Class FormsTests
         Assert.Equal(0, Vars("g_EditFlag"))
         Forms("收入支出流水账").Open()
         DataTables("流水账").AddNew()
+        DataTables("账户名称").DataRows(0)("当前金额") = 5
         Ctl("收入支出流水账", "Btn_取消").PerformClick()
         Assert.False(DataTables("流水账").HasChanges)
+        Assert.False(DataTables("账户名称").HasChanges)
         Assert.False(Forms("收入支出流水账").Opened)
     End Sub
 
@@ -186,10 +197,17 @@ Public Class FormsTests
         AddRow("流水账", "流水账类型", 0, "账户名称", "钱包", "收入", 12.5, "发生日期", Date.Today)
         Forms("资金流动明细表").Open()
         Assert.Equal(Date.Today.AddDays(-31), Ctl("资金流动明细表", "DatePk_开始日期").Value)
+        Dim g = Tables("流水账").Grid
+        Dim shown = Function(c As String) g(g.Columns.Cast(Of DataGridViewColumn).First(Function(x) x.DataPropertyName = c).Index, 0).FormattedValue
+        Assert.Equal({Format(Date.Today, "yyyy年MM月dd日"), Format(12.5, "C")}, {shown("发生日期"), shown("收入")})
         Dim pdf = IO.Path.Combine(ProjectPath, "明细.pdf")
         Answer(pdf)
         Ctl("资金流动明细表", "Btn_导出PDF").PerformClick()
         Assert.StartsWith("%PDF", IO.File.ReadAllText(pdf).Substring(0, 4))
+        Dim read As New Diagnostics.ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.RedirectStandardOutput = True, .UseShellExecute = False, .StandardOutputEncoding = Text.Encoding.UTF8}
+        Dim printed = Diagnostics.Process.Start(read).StandardOutput.ReadToEnd()
+        Assert.Contains(Format(12.5, "C"), printed)
+        Assert.DoesNotContain("0:00:00", printed)
         Assert.Equal(pdf, Foxtable.Process.Started.Last())
         Assert.Equal("账户资金流动明细", Tables("流水账").PrintInfo.Title)
     End Sub
@@ -217,6 +235,8 @@ Public Class FormsTests
     Public Sub J42_statistics_list_the_years_total_the_amounts_and_print_charts()
         AddRow("收支汇总表", "金额", 10.0)
         AddRow("收支汇总表", "金额", 20.0)
+        Forms("收入统计分析").Open()
+        Ctl("收入统计分析", "Btn_合计").PerformClick()
         Forms("历史收支统计分析").Open()
         Assert.Equal(9, Ctl("历史收支统计分析", "Comb_年份").Items.Count)
         Assert.Equal(Drawing.Color.White, Tables("历史收支统计分析_Tbl_Count").Grid.BackColor)
@@ -237,7 +257,8 @@ Public Class FormsTests
     Public Sub J43_companies_delete_with_confirmation_and_cancel()
         Query("Insert Into {公司信息} ([单位名]) Values ('甲公司')")
         Forms("单位管理").Open()
-        Assert.False(Tables("公司信息").Cols("创建日期").AllowEdit)
+        Assert.False(TypeInto("公司信息", 0, "创建日期", "2020-01-01"))
+        Assert.True(TypeInto("公司信息", 0, "单位电话", "123"))
         Tables("公司信息").Position = 0
         Answer(DialogResult.No)
         Ctl("单位管理", "Btn_删除").PerformClick()

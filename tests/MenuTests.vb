@@ -92,6 +92,7 @@ Public Class MenuTests
 
     <Fact>
     Public Sub J51_ribbon_tabs_pick_the_navigation_page_and_show_the_ConfigBar_on_page_2_only()
+        Assert.True(ConfigBar.Items.All(Function(i) Not i.Available))
         Forms("系统导航窗口").Close()
         Dim page As WinForm.TabControl = Nothing
         For Each t In {(3, 2, True), (0, 0, False), (1, 1, False)}
@@ -166,6 +167,8 @@ Public Class MenuTests
 
     <Fact>
     Public Sub J56_memo_and_contact_commands_click_their_window_buttons()
+        Item("新增备忘录_3").PerformClick()
+        Assert.Same(BaseMainForm.TableArea.TabPages("备忘录"), Tables("备忘录").Grid.Parent)
         Forms("备忘录管理").Open()
         Forms("通讯录管理").Open()
         For Each pair In {({"新增备忘录_3", "备忘录管理", "新增备忘录"}), ({"删除备忘录_1", "备忘录管理", "删除备忘录"}), ({"备忘录导出", "备忘录管理", "Btn_导出"}),
@@ -187,8 +190,17 @@ Public Class MenuTests
         Tables("词典").Position = 0
         Item("锁定行").PerformClick()
         Assert.Equal(True, Tables("词典").Current.DataRow("_Locked"))
+        Assert.False(TypeInto("词典", 0, "名称", "改"))
+        Item("表格剪切_1").PerformClick()
+        Item("删除行").PerformClick()
+        Assert.Equal({"现金", "4"}, {Tables("词典").Rows(0)("名称"), CStr(Tables("词典").Rows.Count)})
         Item("解锁行").PerformClick()
         Assert.Equal(False, Tables("词典").Current.DataRow("_Locked"))
+        Assert.True(TypeInto("词典", 0, "名称", "改"))
+        SelectCell("词典", 1, "名称")
+        Item("插入行").PerformClick()
+        Assert.Equal({Nothing, "银行存款"}, {Tables("词典").Current("名称"), Tables("词典").Rows(2)("名称")})
+        Assert.Equal(1, Tables("词典").Position)
         Forms("表列宽设置").Open()
         Dim n = 0
         AddHandler CType(Forms("表列宽设置").Controls("Btn_表上移"), Button).Click, Sub() n += 1
@@ -241,6 +253,24 @@ Public Class MenuTests
         Assert.Equal(1, t.Rows.Count)
         Item("筛选锁定").PerformClick()
         Assert.Equal(True, t.Rows(0).DataRow("_Locked"))
+        Item("取消过滤").PerformClick()
+        SelectCell("流水账", 0, "发生日期")
+        Item("Quarter").PerformClick()
+        Assert.Equal(If((Date.Today.AddDays(-40).Month - 1) \ 3 = (Date.Today.Month - 1) \ 3, 2, 1), t.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub J59_like_takes_the_users_wildcards()
+        For Each note In {"早饭", "午饭", "晚餐", Nothing}
+            AddRow("流水账", "流水账类型", 5, "备注", note)
+        Next
+        Dim t = Tables("流水账")
+        SelectCell("流水账", 0, "备注")
+        For Each c In {("*饭", "类似", 2), ("?餐", "类似", 1), ("早*", "不类似", 3)}
+            Answer(c.Item1)
+            Item(c.Item2).PerformClick()
+            Assert.True(c.Item3 = t.Rows.Count, c.Item1)
+        Next
     End Sub
 
     <Fact>
@@ -281,6 +311,23 @@ Public Class MenuTests
             Item(pair(0)).PerformClick()
             Assert.Equal(pair(1), Foxtable.Process.Started.Last())
         Next
+    End Sub
+
+    <Fact>
+    Public Sub J3_J61_rows_typed_in_the_grids_are_saved_when_the_program_ends()
+        Fire(Tables("账户名称").Grid, "Enter")
+        Item("新增行").PerformClick()
+        TypeInto("账户名称", 0, "账户名称", "钱包")
+        TypeInto("账户名称", 0, "当前金额", "100")
+        Fire(Tables("流水账").Grid, "Enter")
+        Item("新增行").PerformClick()
+        For Each cell In {({"流水账类型", "0"}), ({"账户名称", "钱包"}), ({"收入", "50"})}
+            TypeInto("流水账", 0, cell(0), cell(1))
+        Next
+        Item("退出系统").PerformClick()
+        Start.Startup(ProjectPath)
+        Assert.Equal(150.0, DataTables("账户名称").Find("[账户名称] = '钱包'")("当前金额"))
+        Assert.Equal(50.0, DataTables("流水账").Find("[账户名称] = '钱包'")("收入"))
     End Sub
 
     <Fact>

@@ -107,6 +107,16 @@ Public Module TestProject
         Return New SQLCommand With {.CommandText = sql}.ExecuteReader()
     End Function
 
+    ''' <summary>Types text into a cell of a table's grid as a user does; False when the cell refuses the edit.</summary>
+    Public Function TypeInto(table As String, row As Integer, column As String, text As String) As Boolean
+        Dim g = Tables(table).Grid
+        If BaseMainForm.TableArea.TabPages.ContainsKey(table) Then BaseMainForm.TableArea.SelectedTab = BaseMainForm.TableArea.TabPages(table)
+        g.CurrentCell = g(g.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = column).Index, row)
+        If Not g.BeginEdit(True) Then Return False
+        g.EditingControl.Text = text
+        Return g.EndEdit()
+    End Function
+
     ''' <summary>Raises a control's event as a user's action would.</summary>
     Public Sub Fire(control As Object, eventName As String, Optional e As EventArgs = Nothing)
         control.GetType().GetMethod("On" & eventName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {If(e, EventArgs.Empty)})
