@@ -55,6 +55,7 @@ Namespace Foxtable.WinForm
         Public Sub Open(Optional x As Integer = Integer.MaxValue, Optional y As Integer = Integer.MaxValue)
             If Opened Then
                 _base.Activate()
+                _base.BringToFront()
                 Return
             End If
             Dim f = BaseForm
