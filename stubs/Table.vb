@@ -247,8 +247,10 @@ Namespace Foxtable
             For Each column In _order
                 Dim named = _grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.DataPropertyName = column)
                 If named Is Nothing Then Continue For
-                _grid.Columns.Remove(named)
-                _grid.Columns.Insert(place, named)
+                If named.Index <> place Then
+                    _grid.Columns.Remove(named)
+                    _grid.Columns.Insert(place, named)
+                End If
                 place += 1
             Next
             For Each c As DataGridViewColumn In _grid.Columns
