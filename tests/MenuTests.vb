@@ -25,13 +25,6 @@ Public Class MenuTests
         Throw New ArgumentException(name)
     End Function
 
-    Private Shared Sub SelectCell(table As String, row As Integer, column As String)
-        Dim g = Tables(table).Grid
-        BaseMainForm.TableArea.SelectedTab = BaseMainForm.TableArea.TabPages(table)
-        g.CurrentCell = g(g.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = column).Index, row)
-        Fire(g, "Enter")
-    End Sub
-
     Private Shared Function Memo() As RichTextBox
         Return Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
     End Function

@@ -107,11 +107,18 @@ Public Module TestProject
         Return New SQLCommand With {.CommandText = sql}.ExecuteReader()
     End Function
 
-    ''' <summary>Types text into a cell of a table's grid as a user does; False when the cell refuses the edit.</summary>
-    Public Function TypeInto(table As String, row As Integer, column As String, text As String) As Boolean
+    ''' <summary>Selects a cell of a table's grid as a user's click does, showing the table's page of the main window.</summary>
+    Public Sub SelectCell(table As String, row As Integer, column As String)
         Dim g = Tables(table).Grid
         If BaseMainForm.TableArea.TabPages.ContainsKey(table) Then BaseMainForm.TableArea.SelectedTab = BaseMainForm.TableArea.TabPages(table)
         g.CurrentCell = g(g.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = column).Index, row)
+        Fire(g, "Enter")
+    End Sub
+
+    ''' <summary>Types text into a cell of a table's grid as a user does; False when the cell refuses the edit.</summary>
+    Public Function TypeInto(table As String, row As Integer, column As String, text As String) As Boolean
+        SelectCell(table, row, column)
+        Dim g = Tables(table).Grid
         If Not g.BeginEdit(True) Then Return False
         g.EditingControl.Text = text
         Return g.EndEdit()
