@@ -310,7 +310,9 @@ Namespace Foxtable
             Dim totals As New List(Of String)
             For Each g In SubtotalGroups
                 If g.Aggregate = AggregateEnum.Sum AndAlso _dataTable.BaseTable.Columns.Contains(g.TotalOn) Then
-                    totals.Add(g.Caption & " " & g.TotalOn & ": " & CStr(_dataTable.BaseTable.Compute("Sum([" & g.TotalOn & "])", _view.RowFilter)))
+                    ' A sum over no rows is 0.
+                    Dim sum = _dataTable.BaseTable.Compute("Sum([" & g.TotalOn & "])", _view.RowFilter)
+                    totals.Add(g.Caption & " " & g.TotalOn & ": " & CStr(If(IsDBNull(sum), 0, sum)))
                 End If
             Next
             Grid.Footer.Text = String.Join("  ", totals)

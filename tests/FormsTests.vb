@@ -254,6 +254,14 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub J42_totals_over_no_rows_are_zero()
+        Forms("历史收支统计分析").Open()
+        Ctl("历史收支统计分析", "Btn_合计").PerformClick()
+        Assert.Equal("总计 金额: 0", Tables("历史收支统计分析_Tbl_BaseCount").Grid.Footer.Text)
+        Assert.Equal("总计 金额: 0", Tables("历史收支统计分析_Tbl_Count").Grid.Footer.Text)
+    End Sub
+
+    <Fact>
     Public Sub J43_companies_delete_with_confirmation_and_cancel()
         Query("Insert Into {公司信息} ([单位名]) Values ('甲公司')")
         Forms("单位管理").Open()
