@@ -48,6 +48,8 @@ Namespace Foxtable
             If Not Stored Then Return
             Dim sql = "SELECT * FROM " & Quote(Name)
             If LoadFilter > "" Then sql &= " WHERE " & LoadFilter
+            ' Rows come in their _SortKey order, a row without one by its _Identify.
+            If BaseTable.Columns.Contains("_SortKey") Then sql &= " ORDER BY COALESCE(_SortKey, _Identify), _Identify"
             Dim loaded = Connections.Query(ConnectionName, sql, Nothing)
             BaseTable.Rows.Clear()
             For Each r As System.Data.DataRow In loaded.Rows

@@ -60,7 +60,13 @@ Namespace Foxtable
                 End If
                 Dim rows = t.DataTable.BaseTable.Rows
                 Dim r = t.DataTable.BaseTable.NewRow()
-                rows.InsertAt(r, rows.IndexOf(t.Current.DataRow.BaseRow))
+                Dim index = rows.IndexOf(t.Current.DataRow.BaseRow)
+                ' A sort key between its neighbours' (before the first row's) keeps the row's place once saved and loaded again.
+                If rows(index).Table.Columns.Contains("_SortKey") AndAlso Not rows(index).IsNull("_SortKey") Then
+                    Dim nextKey = CDbl(rows(index)("_SortKey"))
+                    r("_SortKey") = If(index > 0 AndAlso Not rows(index - 1).IsNull("_SortKey"), (CDbl(rows(index - 1)("_SortKey")) + nextKey) / 2, nextKey - 1)
+                End If
+                rows.InsertAt(r, index)
                 t.Position = t.FindRow(t.DataTable.Wrap(r))
             End Sub
 

@@ -202,6 +202,22 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub J57_inserted_rows_keep_their_places_after_a_save()
+        For Each code In {"USD", "EUR", "JPY"}
+            AddRow("货币类型", "货币代码", code)
+        Next
+        SelectCell("货币类型", 2, "货币代码")
+        Item("插入行").PerformClick()
+        Assert.True(TypeInto("货币类型", 2, "货币代码", "HKD"))
+        SelectCell("货币类型", 0, "货币代码")
+        Item("插入行").PerformClick()
+        Assert.True(TypeInto("货币类型", 0, "货币代码", "AUD"))
+        DataTables("货币类型").Save()
+        DataTables("货币类型").Load()
+        Assert.Equal({"AUD", "CNY", "USD", "HKD", "EUR", "JPY"}, Tables("货币类型").Rows.Select(Function(r) CStr(r("货币代码"))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub J58_sort_by_the_selected_column_and_undo()
         SelectCell("词典", 0, "名称")
         Item("降序").PerformClick()
