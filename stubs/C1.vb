@@ -13,6 +13,14 @@ Namespace C1.Win.C1FlexGrid
         Public Sub New()
             Controls.Add(Footer)
         End Sub
+
+        ''' <summary>Mono's DataGridView docks no child control: the footer is put at the bottom here, above the scroll bar.</summary>
+        Protected Overrides Sub OnLayout(e As System.Windows.Forms.LayoutEventArgs)
+            MyBase.OnLayout(e)
+            If Footer Is Nothing Then Return ' DataGridView's constructor lays out before the footer exists
+            Dim bar = If(HorizontalScrollBar.Visible, HorizontalScrollBar.Height, 0)
+            Footer.SetBounds(0, ClientSize.Height - Footer.Height - bar, ClientSize.Width, Footer.Height)
+        End Sub
     End Class
 
     Public Class CellStyleCollection
