@@ -243,15 +243,15 @@ Namespace Foxtable
                 End If
             Next
             ' Mono orders columns of the same DisplayIndex by Index: the columns are put in order, then shown so.
-            Dim place = 0
-            For Each column In _order
-                Dim named = _grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.DataPropertyName = column)
-                If named Is Nothing Then Continue For
-                If named.Index <> place Then
-                    _grid.Columns.Remove(named)
-                    _grid.Columns.Insert(place, named)
+            ' Hidden columns go last, as Mono counts their widths when it scrolls to a column after them.
+            Dim columns = _grid.Columns.Cast(Of DataGridViewColumn).ToList()
+            Dim wanted = _order.Select(Function(name) columns.FirstOrDefault(Function(c) c.DataPropertyName = name)).Where(Function(c) c IsNot Nothing).ToList()
+            wanted.AddRange(columns.Except(wanted).OrderBy(Function(c) Not c.Visible))
+            For place = 0 To wanted.Count - 1
+                If wanted(place).Index <> place Then
+                    _grid.Columns.Remove(wanted(place))
+                    _grid.Columns.Insert(place, wanted(place))
                 End If
-                place += 1
             Next
             For Each c As DataGridViewColumn In _grid.Columns
                 c.DisplayIndex = c.Index
