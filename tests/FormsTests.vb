@@ -98,6 +98,7 @@ Public Class FormsTests
         Forms("货币类型").Open()
         Assert.True(Tables("货币类型").Cols("汇率").Visible)
         Assert.False(Tables("货币类型").Cols("创建时间").Visible)
+        Assert.Equal(0, Tables("货币类型").Grid.HorizontalScrollingOffset)
         Ctl("货币类型", "Btn_增加").PerformClick()
         Assert.Equal(2, Tables("货币类型").Rows.Count)
         Assert.NotNull(Tables("货币类型").Current("创建时间"))
@@ -259,6 +260,8 @@ Public Class FormsTests
         Ctl("历史收支统计分析", "Btn_合计").PerformClick()
         Assert.Equal("总计 金额: 0", Tables("历史收支统计分析_Tbl_BaseCount").Grid.Footer.Text)
         Assert.Equal("总计 金额: 0", Tables("历史收支统计分析_Tbl_Count").Grid.Footer.Text)
+        Dim g = Tables("历史收支统计分析_Tbl_Count").Grid
+        Assert.True(g.Footer.Top > g.ColumnHeadersHeight)
     End Sub
 
     <Fact>
