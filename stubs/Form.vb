@@ -181,15 +181,16 @@ Namespace Foxtable.WinForm
             Dim c = CType(Activator.CreateInstance(type), SWF.Control)
             c.Name = x.@name
             If x.@text IsNot Nothing Then c.Text = x.@text
+            If x.@Orientation IsNot Nothing Then CType(c, SWF.SplitContainer).Orientation = CType([Enum].Parse(GetType(SWF.Orientation), x.@Orientation), SWF.Orientation)
+            ' A container or list gets a size of its own, and the view's width and height come over it.
+            If TypeOf c Is SWF.SplitContainer OrElse TypeOf c Is SWF.TabControl OrElse TypeOf c Is SWF.Panel AndAlso Not TypeOf c Is Table AndAlso Not TypeOf c Is SWF.TabPage Then c.Size = New Size(860, 300)
+            If TypeOf c Is SWF.TreeView OrElse TypeOf c Is SWF.RichTextBox OrElse TypeOf c Is SWF.ListView Then c.Size = New Size(260, 260)
             If x.@width IsNot Nothing Then c.Width = CInt(x.@width)
             If x.@height IsNot Nothing Then c.Height = CInt(x.@height)
             If x.@bind IsNot Nothing Then c.Tag = x.@bind
             If x.@visible = "False" Then c.Visible = False
             If TypeOf c Is Table Then CType(c, Table).Table = TableFor(x)
             If TypeOf c Is ListView AndAlso x.@table IsNot Nothing Then FillList(CType(c, ListView), x)
-            If TypeOf c Is SWF.SplitContainer Then c.Size = New Size(If(c.Width > 150, c.Width, 860), If(c.Height > 100, c.Height, 400))
-            If TypeOf c Is SWF.TabControl OrElse TypeOf c Is SWF.Panel AndAlso Not TypeOf c Is Table Then c.Size = New Size(If(c.Width > 200, c.Width, 860), If(c.Height > 100, c.Height, 300))
-            If TypeOf c Is SWF.TreeView OrElse TypeOf c Is SWF.RichTextBox OrElse TypeOf c Is SWF.ListView Then c.Size = New Size(If(c.Width > 100, c.Width, 260), If(c.Height > 100, c.Height, 260))
             If TypeOf c Is SWF.TabPage Then
                 _controls(x.@name & "") = c
             ElseIf c.Name > "" Then
