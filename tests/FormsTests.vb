@@ -455,4 +455,32 @@ Public Class FormsTests
         Ctl("家庭成员", "Btn_删除").PerformClick()
         Assert.Equal(0, Tables("家庭成员").Rows.Count)
     End Sub
+
+    <Fact>
+    Public Sub View_every_form_opens_with_its_controls_whole_inside_its_window()
+        Dim misplaced As New List(Of String)
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(IO.Path.Combine(ProjectPath, "view.xml")), "<form name=""([^""]+)""")
+            Forms(m.Groups(1).Value).Open()
+            Dim window = Forms(m.Groups(1).Value).BaseForm
+            Application.DoEvents()
+            FindMisplaced(window, window, misplaced)
+        Next
+        Assert.Empty(misplaced)
+    End Sub
+
+    ''' <summary>Each shown control below c that lies outside the window, or outside a container that does not scroll; each page of a tab control in turn.</summary>
+    Private Shared Sub FindMisplaced(window As Form, c As Control, misplaced As List(Of String))
+        For Each child As Control In c.Controls
+            If Not child.Visible Then Continue For
+            If Not window.ClientRectangle.Contains(New Rectangle(window.PointToClient(child.PointToScreen(Point.Empty)), child.Size)) Then misplaced.Add(window.Name & " " & child.Name & ": outside the window")
+            If Not (TypeOf c Is ScrollableControl AndAlso CType(c, ScrollableControl).AutoScroll OrElse TypeOf c Is TabControl) AndAlso Not c.ClientRectangle.Contains(child.Bounds) Then misplaced.Add(window.Name & " " & child.Name & ": cut off by " & c.Name)
+            If TypeOf child Is DataGridView Then Continue For
+            Dim tabs = TryCast(child, TabControl)
+            For i = 0 To If(tabs Is Nothing, 0, tabs.TabCount - 1)
+                If tabs IsNot Nothing Then tabs.SelectedIndex = i
+                Application.DoEvents()
+                FindMisplaced(window, child, misplaced)
+            Next
+        Next
+    End Sub
 End Class
