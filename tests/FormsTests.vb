@@ -460,8 +460,9 @@ Public Class FormsTests
     Public Sub View_every_form_opens_with_its_controls_whole_inside_its_window()
         Dim misplaced As New List(Of String)
         For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(IO.Path.Combine(ProjectPath, "view.xml")), "<form name=""([^""]+)""")
-            Forms(m.Groups(1).Value).Open()
-            Dim window = Forms(m.Groups(1).Value).BaseForm
+            Dim form = Forms(m.Groups(1).Value)
+            form.Open()
+            Dim window = form.BaseForm
             Application.DoEvents()
             FindMisplaced(window, window, misplaced)
         Next
@@ -476,8 +477,12 @@ Public Class FormsTests
             If Not (TypeOf c Is ScrollableControl AndAlso CType(c, ScrollableControl).AutoScroll OrElse TypeOf c Is TabControl) AndAlso Not c.ClientRectangle.Contains(child.Bounds) Then misplaced.Add(window.Name & " " & child.Name & ": cut off by " & c.Name)
             If TypeOf child Is DataGridView Then Continue For
             Dim tabs = TryCast(child, TabControl)
-            For i = 0 To If(tabs Is Nothing, 0, tabs.TabCount - 1)
-                If tabs IsNot Nothing Then tabs.SelectedIndex = i
+            If tabs Is Nothing Then
+                FindMisplaced(window, child, misplaced)
+                Continue For
+            End If
+            For i = 0 To tabs.TabCount - 1
+                tabs.SelectedIndex = i
                 Application.DoEvents()
                 FindMisplaced(window, child, misplaced)
             Next
