@@ -281,8 +281,9 @@ Public Class DataTests
         Assert.False(CBool(Functions.Execute("连接Access数据库文件", "坏库", notDatabase, "")))
         Assert.Equal("数据库连接错误,请重新设置!", Messages.Last())
         Answer(DialogResult.OK, DialogResult.OK)
-        Assert.False(CBool(Functions.Execute("连接SQLServer数据库文件", "服务器库", "localhost", "库", "sa", "")))
+        Assert.False(CBool(Functions.Execute("连接SQLServer数据库文件", "服务器库", "localhost", "库", "sa", "秘密")))
         Assert.False(Connections.Contains("服务器库"))
+        Assert.DoesNotContain(Messages, Function(m) m.Contains("秘密"))
     End Sub
 
     <Fact>
@@ -297,11 +298,14 @@ Public Class DataTests
     Public Sub J14_one_log_file_a_day()
         Functions.Execute("运行时_写日志", 0, "测试函数", "第一条")
         Functions.Execute("运行时_写日志", 4, "测试函数", "第二条")
+        Functions.Execute("运行时_写日志", 1, "名字长过二十个字的函数用来测试日志对齐是否正常", "第三条")
         Dim log = IO.File.ReadAllText(ProjectPath & "Log/" & Format(Date.Today, "yyyyMMdd") & ".txt")
         Assert.Contains("[提示信息]", log)
         Assert.Contains("[严重错误]", log)
         Assert.Contains("第一条", log)
-        Assert.True(log.IndexOf("第一条") < log.IndexOf("第二条"))
+        Assert.True(log.IndexOf("第一条") < log.IndexOf("第二条") AndAlso log.IndexOf("第二条") < log.IndexOf("第三条"))
+        Assert.Contains("  [测试函数" & Space(16) & "] 第一条", log)
+        Assert.DoesNotContain(ChrW(0).ToString(), log)
         Dim written = Date.ParseExact(log.Substring(1, 20), "yyyy年MM月dd日 HH:mm:ss", Nothing)
         Assert.InRange((Date.Now - written).TotalMinutes, 0, 1)
     End Sub

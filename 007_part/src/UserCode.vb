@@ -49,7 +49,7 @@ Module UserCode
                 ' The node key is the row's 节点编号, which the delete and copy routines read back.
                 nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoFolderClose16.ico")
             Else
-                nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoClose16")
+                nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoClose16.ico")
             End If
 
         Next
@@ -263,7 +263,7 @@ Module UserCode
 
                 strConnectTmp = "Provider=SQLOLEDB.1;Password=" & strPassWord & ";Persist Security Info=True;User ID=" & strUser & ";Initial Catalog=" & strDBFile & ";Data Source=" & strServerName
 
-                MessageBox.Show(strConnectTmp)
+                MessageBox.Show("Initial Catalog=" & strDBFile & ";Data Source=" & strServerName)
                 If Not Connections.TryConnect(strConnectTmp) Then
                     MessageBox.Show("数据库连接错误,请重新设置!", "错误", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
@@ -413,10 +413,9 @@ Module UserCode
         End Select
 
 
-        ' Pads the function name to 20 characters so the note column lines up; a 12-character name
-        ' gets 8 padding characters. A name longer than 20 makes the count negative, and New
-        ' String throws.
-        strFnNameLine = New String(Chr(0), 20 - strFnName.Length)
+        ' Pads the function name with spaces to 20 characters so the note column lines up; a
+        ' 12-character name gets 8 spaces, and a name longer than 20 gets none.
+        strFnNameLine = Space(Math.Max(0, 20 - strFnName.Length))
 
         strFnNameLine = "  [" & strFnName & strFnNameLine & "] "
 
