@@ -103,6 +103,12 @@ Public Class DataTests
         r.Save()
         Assert.Equal(100, Balance("钱包"))
         Assert.Equal(0, Query("Select * From {流水账}").DataRows.Count)
+        Dim draft = DataTables("流水账").AddNew()
+        draft("流水账类型") = 0
+        draft("账户名称") = "钱包"
+        draft("收入") = 40
+        draft.Delete()
+        Assert.Equal(100, Balance("钱包"))
     End Sub
 
     <Theory>

@@ -33,7 +33,7 @@ Public Module UserCode
                     DataTables("账户名称").LoadFilter = ""
                     DataTables("账户名称").Load(True, Nothing)
                 End If
-                Dim drCost As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("账户名称") & "'", "", 0)
+                Dim drCost As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
                 ' If the entry's account is not found, nothing is adjusted, including the
                 ' receiving side of a type 4 entry.
                 If drCost IsNot Nothing
@@ -57,7 +57,7 @@ Public Module UserCode
                     ' Second leg of type 4: if 支出 50 leaves account A and 收入 50 goes to B, then A
                     ' drops by 50 and B rises by 50.
                     If e.DataRow("流水账类型") = 4
-                        drCost = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("收支基本类型") & "'", "", 0)
+                        drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
                         If drCost IsNot Nothing
                             curMoney = drCost("当前金额")
                             result = curMoney + e.DataRow("收入")
@@ -104,7 +104,7 @@ Public Module UserCode
                 Select Case e.DataRow("流水账类型")
                     Case 0,2
                         If e.DataCol.Name = "收入" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("账户名称") & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing
                                 ' Only the difference is applied. For example, 收入 changing from
                                 ' 200 to 250 adds 50. The account row is not saved here; the save
@@ -117,11 +117,11 @@ Public Module UserCode
                         ' account and puts it on the new one.
                         If e.DataCol.Name = "账户名称" Then
                             moneyDif = CDbl(e.DataRow("收入"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.OldValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing
                                 drCost("当前金额") -= moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.NewValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing
                                 drCost("当前金额") += moneyDif
                             End If
@@ -129,7 +129,7 @@ Public Module UserCode
                     ' Expense types mirror the income case with the signs reversed.
                     Case 1,3
                         If e.DataCol.Name = "支出" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("账户名称") & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 moneyDif = e.NewValue - e.OldValue
                                 drCost("当前金额") -= moneyDif
@@ -137,18 +137,18 @@ Public Module UserCode
                         End If
                         If e.DataCol.Name = "账户名称" Then
                             moneyDif = CDbl(e.DataRow("支出"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.OldValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 drCost("当前金额") += moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.NewValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 drCost("当前金额") -= moneyDif
                             End If
                         End If
                     Case 4
                         If e.DataCol.Name = "支出" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("账户名称") & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 moneyDif = e.NewValue - e.OldValue
                                 drCost("当前金额") -= moneyDif
@@ -156,18 +156,18 @@ Public Module UserCode
                         End If
                         If e.DataCol.Name = "账户名称" Then
                             moneyDif = CDbl(e.DataRow("支出"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.OldValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 drCost("当前金额") += moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.NewValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 drCost("当前金额") -= moneyDif
                             End If
                         End If
                         ' Receiving side of type 4, adjusted by the change in 收入.
                         If e.DataCol.Name = "收入" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("收支基本类型") & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 moneyDif = e.NewValue - e.OldValue
                                 drCost("当前金额") += moneyDif
@@ -177,11 +177,11 @@ Public Module UserCode
                         ' to the new one.
                         If e.DataCol.Name = "收支基本类型" Then
                             moneyDif = CDbl(e.DataRow("收入"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.OldValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 drCost("当前金额") -= moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & e.NewValue & "'", "", 0)
+                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
                             If drCost IsNot Nothing Then
                                 drCost("当前金额") += moneyDif
                             End If
@@ -210,15 +210,15 @@ Public Module UserCode
     ''' <param name="e">包含事件数据的对象。</param>
     Public Sub DataRowDeleting(ByVal e As Foxtable.DataRowEventArgs)
         '这里可以写将行临时删除前的处理代码
-        If e.DataRow("流水账类型") > 4
-            ' Types above 4 do not affect balances.
+        If e.DataRow("流水账类型") > 4 OrElse e.DataRow.RowState = Foxtable.DataRowState.Added
+            ' Types above 4 do not affect balances, and an entry never saved has not moved one yet.
             Exit Sub
         End If
         If DataTables("账户名称").LoadFilter > ""
             DataTables("账户名称").LoadFilter = ""
             DataTables("账户名称").Load(True, Nothing)
         End If
-        Dim drCost As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("账户名称") & "'", "", 0)
+        Dim drCost As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
         If drCost IsNot Nothing Then
             Dim curMoney As Double = drCost("当前金额")
             Dim result As Double
@@ -241,7 +241,7 @@ Public Module UserCode
             drCost.Save
             ' Undo the receiving leg of a type 4 entry as well.
             If e.DataRow("流水账类型") = 4
-                drCost = DataTables("账户名称").Find("账户名称 = '" & e.DataRow("收支基本类型") & "'", "", 0)
+                drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
                 If drCost IsNot Nothing
                     curMoney = drCost("当前金额")
                     result = curMoney - e.DataRow("收入")
