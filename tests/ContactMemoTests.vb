@@ -188,6 +188,18 @@ Public Class ContactMemoTests
         Assert.False(menu.Items("上移").Enabled)
         Assert.True(menu.Items("下移").Enabled)
         menu.Strip.Close()
+        tree.SelectedNode = tree.Nodes(0)
+        Fire(tree, "MouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        Assert.True(menu.Strip.Visible)
+        Assert.True(menu.Items("新增联系人").Enabled)
+        Assert.False(menu.Items("删除文件夹").Enabled)
+        menu.Strip.Close()
+        Dim memoTree = NavTree("备忘录树")
+        memoTree.SelectedNode = memoTree.Nodes(0)
+        Fire(memoTree, "MouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        Assert.True(ContextMenus("备忘录目录树菜单").Strip.Visible)
+        Assert.True(ContextMenus("备忘录目录树菜单").Items("新增备忘录").Enabled)
+        ContextMenus("备忘录目录树菜单").Strip.Close()
     End Sub
 
     <Fact>

@@ -385,6 +385,12 @@ Public Class FormsTests
         Dim listed = Query("Select * From {系统表列表}").DataRows
         Assert.Equal(Tables.Count(), listed.Count)
         Assert.Equal("Inner", DataTables("系统表列表").Find("表名称 = '流水账'")("表类型"))
+        Dim ledger = DataTables("系统表列表").Find("表名称 = '流水账'")
+        ledger("装载") = False
+        ledger.Save()
+        Ctl("系统开发工作台", "Btn_系统表列表").PerformClick()
+        Assert.Equal(Tables.Count(), Query("Select * From {系统表列表}").DataRows.Count)
+        Assert.Equal(False, DataTables("系统表列表").Find("表名称 = '流水账'")("装载"))
         Ctl("系统开发工作台", "Txt_加载表").Value = "无此表"
         Answer(DialogResult.OK)
         Ctl("系统开发工作台", "Btn_加载").PerformClick()

@@ -177,8 +177,6 @@ Partial Public Module UserCode
         Dim DNow As Foxtable.DataRow
 
         If Nod Is Nothing Then Exit Sub
-        '不在所有联系人节点，不能设置右键菜单
-        If Nod.Text = "所有联系人" Then Exit Sub
 
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' Node names hold 节点编号 values, so this conversion expects a numeric name.

@@ -71,8 +71,9 @@ Partial Public Module UserCode
 
         Dim r As Foxtable.DataRow, tx As Table
 
-        ' The list is emptied and the deletion saved before it is rebuilt from the open tables.
-        DataTables("系统表列表").DeleteFor("")
+        ' The rows of tables marked to load are deleted and the deletion saved before the list is
+        ' rebuilt from the open tables; a row marked not to load is kept with its setting.
+        DataTables("系统表列表").DeleteFor("[装载] = True")
         DataTables("系统表列表").Save()
         For Each tx In Tables
             r = DataTables("系统表列表").Find("表名称 = " & "'" & tx.Name & "'", "", 0)

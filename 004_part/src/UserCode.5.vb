@@ -16,11 +16,6 @@ Partial Module UserCode
     Dim tree As Foxtable.WinForm.TreeView = e.Form.Controls("备忘录树")
     treeNode = tree.SelectedNode
     If Not treeNode Is Nothing Then
-      ' The "所有备忘录" node never gets a context menu, whatever the mouse button.
-      If treeNode.Text = "所有备忘录" Then
-        Exit Sub
-      End If
-
       If e.Button = Windows.Forms.MouseButtons.Right Then
         Dim nodeId As Integer, node As Foxtable.DataRow
         ' The node's Name holds its 节点编号, so Name must be numeric for this conversion.
