@@ -152,6 +152,10 @@ Public Class ContactMemoTests
         box.Text = "新的内容"
         Assert.Equal("新的内容", Tables("备忘录").Current("备忘录文本内容"))
         Assert.True(Button("备忘录管理", "保存").Enabled)
+        Fire(box, "LinkClicked", New LinkClickedEventArgs("www.example.com"))
+        Assert.Equal("http://www.example.com", Foxtable.Process.Started.Last())
+        Fire(box, "LinkClicked", New LinkClickedEventArgs("https://example.com/a"))
+        Assert.Equal("https://example.com/a", Foxtable.Process.Started.Last())
     End Sub
 
     <Fact>

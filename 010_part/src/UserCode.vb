@@ -614,7 +614,7 @@ Public Module UserCode
                         Case 1
                             Val2 = ConvertThousand(SubCode)
                         Case Else
-                            If Val1 > 0 Then tmp = ConvertThousand(SubCode) & Units(I-2)
+                            If Val1 > 0 Then tmp = ConvertThousand(SubCode) & Units(I-2) Else tmp = ""
                             If Val2 > "" Then
                                 ' A 零 joins two groups when the lower group had fewer than 4
                                 ' significant digits or the higher one ends in 0. For example,
@@ -662,8 +662,8 @@ Public Module UserCode
                     Val2 &= "零".PadLeft(LPos,"零")
                 End If
                 ' After its leading zeros the decimal part must fit an Integer, or CInt throws.
-                ' Trailing zeros are kept, so ".50" gives 点伍零.
-                Val2 &= CUNUM(CInt(XiaoShuVal))
+                ' Trailing zeros are kept, so ".50" gives 点伍零; all zeros are already written.
+                If LPos < XiaoShuVal.Length Then Val2 &= CUNUM(CInt(XiaoShuVal))
             End If
             Return Val2
         End If
@@ -1225,12 +1225,13 @@ End Function
     Public Sub HandleMemoText_LinkClicked(sender As Object, e As LinkClickedEventArgs)
         Dim LinkStr As String = e.LinkText
         Dim proc As New Foxtable.Process
-        If LinkStr.IndexOf("http:///") <> 0 Then
+        ' A link that names its scheme (http:, https:, mailto: ...) opens as it is; a bare one gets http://.
+        If LinkStr.IndexOf(":") > 0 Then
             proc.File = LinkStr
             proc.Start()
         Else
             If LinkStr.IndexOf(".")>0 Then
-                proc.File = "http:///"&LinkStr
+                proc.File = "http://"&LinkStr
                 proc.Start()
             Else
                 MessageBox.Show("超链接地址格式不对",AppName,MessageBoxButtons.OK,MessageBoxIcon.Information)
