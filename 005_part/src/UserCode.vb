@@ -44,7 +44,7 @@ Public Module UserCode
 
         ' Page 0 of Tab_功能页面 matches this ribbon tab. The tab handlers keep the rule that
         ' ConfigBar items are visible only while page 2 is selected.
-        Dim tabcontrol As WinForm.TabControl = DirectCast(Form.Controls("Tab_功能页面"), WinForm.TabControl)
+        Dim tabcontrol As WinForm.TabControl = Form.Controls("Tab_功能页面")
 
         ' The index is assigned only when it differs, so a page that is already showing is left
         ' alone.
@@ -71,7 +71,7 @@ Public Module UserCode
         End If
 
         ' Page 1 goes with this ribbon tab, so the ConfigBar stays hidden.
-        Dim tabcontrol As WinForm.TabControl = DirectCast(Form.Controls("Tab_功能页面"), WinForm.TabControl)
+        Dim tabcontrol As WinForm.TabControl = Form.Controls("Tab_功能页面")
 
         If tabcontrol.SelectedIndex <> 1 Then
             tabcontrol.SelectedIndex = 1
@@ -94,7 +94,7 @@ Public Module UserCode
         End If
 
         ' Page 2 is the configuration page and is the only page that shows the ConfigBar items.
-        Dim tabcontrol As WinForm.TabControl = DirectCast(Form.Controls("Tab_功能页面"), WinForm.TabControl)
+        Dim tabcontrol As WinForm.TabControl = Form.Controls("Tab_功能页面")
 
         If tabcontrol.SelectedIndex <> 2 Then
             tabcontrol.SelectedIndex = 2
@@ -113,7 +113,7 @@ Public Module UserCode
 
         ' Unlike the Tab_ handlers above, this one does not open the navigation window. It only
         ' brings the ConfigBar back in line with the page currently selected.
-        Dim tabcontrol As WinForm.TabControl = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Tab_功能页面"), WinForm.TabControl)
+        Dim tabcontrol As WinForm.TabControl = OO_00oOO.Forms("系统导航窗口").Controls("Tab_功能页面")
 
         If tabcontrol.SelectedIndex = 2 Then
             For Each btn_form As Object In OO_00oOO.ConfigBar.Items
@@ -130,7 +130,7 @@ Public Module UserCode
     Public Sub Tab_切换_2(ByVal e As RibbonTabEventArgs)
 
         ' Same rule as Tab_切换_1: the ConfigBar is visible only on page 2.
-        Dim tabcontrol As WinForm.TabControl = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Tab_功能页面"), WinForm.TabControl)
+        Dim tabcontrol As WinForm.TabControl = OO_00oOO.Forms("系统导航窗口").Controls("Tab_功能页面")
 
         If tabcontrol.SelectedIndex = 2 Then
             For Each btn_form As Object In OO_00oOO.ConfigBar.Items
@@ -214,7 +214,7 @@ Public Module UserCode
             ' named in the AppDBConnectName variable. That variable has to hold a connection name
             ' by the time this runs.
             OO_00oOO.DataTables(tbName).LoadFilter = ""
-            OO_00oOO.DataTables(tbName).ChangeConnection(CStr(OO_00oOO.Vars.Var("AppDBConnectName")))
+            OO_00oOO.DataTables(tbName).ChangeConnection(OO_00oOO.Vars.Var("AppDBConnectName"))
         End If
         OO_00oOO.Forms("单位管理").Open(Integer.MaxValue, Integer.MaxValue)
     End Sub
@@ -228,106 +228,106 @@ Public Module UserCode
         ' When the window is closed the click is ignored, and nothing opens it here.
         If OO_00oOO.Forms("系统导航窗口").Opened Then
             ' The control name must match the button's name on the navigation window exactly, or
-            ' the cast below has nothing to work with.
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_收入管理"), WinForm.Button)
+            ' the lookup below finds no button to click.
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_收入管理")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 收入分类(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_收入分类"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_收入分类")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 收入统计分析(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_收入统计分析"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_收入统计分析")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 支出管理(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_支出管理"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_支出管理")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 支出分类(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_支出分类"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_支出分类")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 支出统计分析(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_支出统计分析"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_支出统计分析")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 账户管理(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_账户管理"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_账户管理")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 往来关系(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_往来关系"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_往来关系")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 借入管理(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_借入管理"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_借入管理")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 借出管理(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_借出管理"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_借出管理")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 转账管理(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_转账管理"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_转账管理")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 月汇总收支明细表(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_月汇总收支明细表"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_月汇总收支明细表")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 资金流动明细表(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_资金流动明细表"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_资金流动明细表")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 家庭成员(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_家庭成员"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_家庭成员")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 货币类型(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("系统导航窗口").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("系统导航窗口").Controls("Btn_货币类型"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("系统导航窗口").Controls("Btn_货币类型")
             btn.PerformClick()
         End If
     End Sub
@@ -344,15 +344,15 @@ Public Module UserCode
         ' uses MemoListText inside the split container, and every other page index uses MemoText.
         ' All the editing and formatting handlers below repeat this selection, so a change to the
         ' page layout has to be made in each of them.
-        Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+        Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
         Dim richbox As RichTextBox
 
         If TabCon.SelectedIndex = 0 Then
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Else
 
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
         End If
         ' Undo runs only when the box has something to undo, so an empty undo history makes this a
         ' no-op.
@@ -363,15 +363,15 @@ Public Module UserCode
 
     Public Sub 剪切(ByVal e As ContextCommandEventArgs)
         If Not OO_00oOO.Forms("备忘录管理").Opened Then Exit Sub
-        Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+        Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
         Dim richbox As RichTextBox
 
         If TabCon.SelectedIndex = 0 Then
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Else
 
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
         End If
 
         ' Cut runs even with an empty selection. In that case the text box does not change.
@@ -381,15 +381,15 @@ Public Module UserCode
 
     Public Sub 复制(ByVal e As ContextCommandEventArgs)
         If Not OO_00oOO.Forms("备忘录管理").Opened Then Exit Sub
-        Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+        Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
         Dim richbox As RichTextBox
 
         If TabCon.SelectedIndex = 0 Then
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Else
 
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
         End If
         ' Copy needs a non-empty selection, so with nothing selected the clipboard keeps its
         ' previous contents.
@@ -399,15 +399,15 @@ Public Module UserCode
 
     Public Sub 粘贴(ByVal e As ContextCommandEventArgs)
         If Not OO_00oOO.Forms("备忘录管理").Opened Then Exit Sub
-        Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+        Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
         Dim richbox As RichTextBox
 
         If TabCon.SelectedIndex = 0 Then
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Else
 
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
         End If
 
         ' Paste happens only when the clipboard holds text. Clipboard.GetText returns an empty
@@ -419,15 +419,15 @@ Public Module UserCode
 
     Public Sub 全选(ByVal e As ContextCommandEventArgs)
         If Not OO_00oOO.Forms("备忘录管理").Opened Then Exit Sub
-        Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+        Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
         Dim richbox As RichTextBox
 
         If TabCon.SelectedIndex = 0 Then
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Else
 
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
         End If
         richbox.SelectAll()
 
@@ -435,15 +435,15 @@ Public Module UserCode
 
     Public Sub 清空(ByVal e As ContextCommandEventArgs)
         If Not OO_00oOO.Forms("备忘录管理").Opened Then Exit Sub
-        Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+        Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
         Dim richbox As RichTextBox
 
         If TabCon.SelectedIndex = 0 Then
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Else
 
-            richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+            richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
         End If
         ' Clear empties the whole box, not just the selection.
         richbox.Clear()
@@ -454,14 +454,14 @@ Public Module UserCode
     Public Sub 字体_1(ByVal e As ContextCommandEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
             Dim fontDlg As FontDialog
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             fontDlg = New FontDialog()
             ' The dialog starts from the selection's font. When the selection mixes several fonts,
@@ -477,14 +477,14 @@ Public Module UserCode
     Public Sub 字体_2(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
             Dim fontDlg As FontDialog
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' Identical to 字体_1 except that it is bound to a ribbon button instead of a context
             ' command.
@@ -498,14 +498,14 @@ Public Module UserCode
 
     Public Sub 左对齐(ByVal e As RibbonToggleButtonEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' Alignment applies to the paragraphs covered by the selection, or to the caret's
             ' paragraph when nothing is selected.
@@ -515,14 +515,14 @@ Public Module UserCode
 
     Public Sub 居中对齐(ByVal e As RibbonToggleButtonEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             richbox.SelectionAlignment = HorizontalAlignment.Center
         End If
@@ -530,14 +530,14 @@ Public Module UserCode
 
     Public Sub 右对齐(ByVal e As RibbonToggleButtonEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             richbox.SelectionAlignment = HorizontalAlignment.Right
         End If
@@ -545,14 +545,14 @@ Public Module UserCode
 
     Public Sub 字体颜色_1(ByVal e As RibbonColorPickerEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' With an empty selection, the colour applies to text typed next at the caret.
             richbox.SelectionColor = e.ColorPicker.Color
@@ -561,14 +561,14 @@ Public Module UserCode
 
     Public Sub 字体颜色_2(ByVal e As RibbonColorPickerEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             richbox.SelectionColor = e.ColorPicker.Color
         End If
@@ -576,14 +576,14 @@ Public Module UserCode
 
     Public Sub 背景色_1(ByVal e As RibbonColorPickerEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' Highlight colour follows the same selection rule as the font colour handlers.
             richbox.SelectionBackColor = e.ColorPicker.Color
@@ -592,14 +592,14 @@ Public Module UserCode
 
     Public Sub 背景色_2(ByVal e As RibbonColorPickerEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             richbox.SelectionBackColor = e.ColorPicker.Color
         End If
@@ -607,14 +607,14 @@ Public Module UserCode
 
     Public Sub 增加缩进(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' Indent changes in steps of 20 pixels. For example, an indent of 40 becomes 60.
             richbox.SelectionIndent = richbox.SelectionIndent + 20
@@ -623,14 +623,14 @@ Public Module UserCode
 
     Public Sub 减少缩进(ByVal e As RibbonButtonEventArgs)
         If OO_00oOO.Forms("备忘录管理").Opened Then
-            Dim TabCon As WinForm.TabControl = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("备忘录页面"), WinForm.TabControl)
+            Dim TabCon As WinForm.TabControl = OO_00oOO.Forms("备忘录管理").Controls("备忘录页面")
 
             Dim richbox As RichTextBox
 
             If TabCon.SelectedIndex = 0 Then
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                richbox = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                richbox = OO_00oOO.Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' Each call reduces the indent by 20 pixels, which undoes one call of 增加缩进. For
             ' example, 60 becomes 40.
@@ -646,89 +646,89 @@ Public Module UserCode
         ' The numbered variants (_1, _2, _3) are identical. They exist so that ribbon buttons and
         ' context menus can each bind to their own handler while sharing the memo window's button
         ' logic.
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("新增备忘录"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("新增备忘录")
         btn.PerformClick()
     End Sub
 
     Public Sub 新增备忘录_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("新增备忘录"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("新增备忘录")
         btn.PerformClick()
     End Sub
 
     Public Sub 新增备忘录_3(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("新增备忘录"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("新增备忘录")
         btn.PerformClick()
     End Sub
 
     Public Sub 删除备忘录_1(ByVal e As RibbonButtonEventArgs)
         ' Deletion logic, including any confirmation, belongs to the 删除备忘录 button on the memo
         ' window.
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("删除备忘录"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("删除备忘录")
         btn.PerformClick()
     End Sub
 
     Public Sub 删除备忘录_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("删除备忘录"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("删除备忘录")
         btn.PerformClick()
     End Sub
 
     Public Sub 删除备忘录_3(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("删除备忘录"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("删除备忘录")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录重命名_1(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("重命名"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("重命名")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录重命名_2(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("重命名"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("重命名")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录新增文件夹_1(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("新增文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("新增文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录新增文件夹_2(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("新增文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("新增文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录新增文件夹_3(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("新增文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("新增文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录删除文件夹_1(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("删除文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("删除文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录删除文件夹_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("删除文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("删除文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录删除文件夹_3(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("删除文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("删除文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录上移(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("上移"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("上移")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录下移(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("下移"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("下移")
         btn.PerformClick()
     End Sub
 
     Public Sub 备忘录导出(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("备忘录管理").Controls("Btn_导出"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("备忘录管理").Controls("Btn_导出")
         btn.PerformClick()
     End Sub
 
@@ -748,87 +748,87 @@ Public Module UserCode
     Public Sub 通讯录新增联系人_1(ByVal e As RibbonButtonEventArgs)
         ' The contact handlers follow the memo pattern. Each forwards to a Btn_ button on the
         ' 通讯录管理 window so the button holds the only implementation.
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_新增联系人"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_新增联系人")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录新增联系人_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_新增联系人"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_新增联系人")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录新增联系人_3(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_新增联系人"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_新增联系人")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录删除联系人_1(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_删除联系人"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_删除联系人")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录删除联系人_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_删除联系人"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_删除联系人")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录删除联系人_3(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_删除联系人"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_删除联系人")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录新增文件夹_1(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_新增文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_新增文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录新增文件夹_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_新增文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_新增文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录新增文件夹_3(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_新增文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_新增文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录删除文件夹_1(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_删除文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_删除文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录删除文件夹_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_删除文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_删除文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录删除文件夹_3(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_删除文件夹"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_删除文件夹")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录重命名_1(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_重命名"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_重命名")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录重命名_2(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_重命名"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_重命名")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录上移(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_上移"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_上移")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录下移(ByVal e As ContextCommandEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_下移"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_下移")
         btn.PerformClick()
     End Sub
 
     Public Sub 通讯录导出(ByVal e As RibbonButtonEventArgs)
-        Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("通讯录管理").Controls("Btn_导出"), WinForm.Button)
+        Dim btn As WinForm.Button = OO_00oOO.Forms("通讯录管理").Controls("Btn_导出")
         btn.PerformClick()
     End Sub
 
@@ -886,14 +886,14 @@ Public Module UserCode
         ' Table order can be moved only while the column-width settings window is open. Otherwise
         ' the command is ignored.
         If OO_00oOO.Forms("表列宽设置").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("表列宽设置").Controls("Btn_表上移"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("表列宽设置").Controls("Btn_表上移")
             btn.PerformClick()
         End If
     End Sub
 
     Public Sub 表下移(ByVal e As ContextCommandEventArgs)
         If OO_00oOO.Forms("表列宽设置").Opened Then
-            Dim btn As WinForm.Button = DirectCast(OO_00oOO.Forms("表列宽设置").Controls("Btn_表下移"), WinForm.Button)
+            Dim btn As WinForm.Button = OO_00oOO.Forms("表列宽设置").Controls("Btn_表下移")
             btn.PerformClick()
         End If
     End Sub
@@ -1551,11 +1551,8 @@ Public Module UserCode
     End Sub
 
     Public Sub 关于我们(ByVal e As RibbonButtonEventArgs)
-        Dim form As WinForm.Form
-        form = OO_00oOO.Forms("关于我们窗口")
-
         ' Like the other windows, this opens with Integer.MaxValue for both arguments of Open.
-        form.Open(Integer.MaxValue, Integer.MaxValue)
+        OO_00oOO.Forms("关于我们窗口").Open(Integer.MaxValue, Integer.MaxValue)
 
     End Sub
 End Module
