@@ -56,10 +56,6 @@ Namespace C1.Win.C1Command
         Inherits System.Windows.Forms.TabControl
         Public BorderStyle As System.Windows.Forms.BorderStyle
     End Class
-
-    Public Class C1DockingTabPage
-        Inherits System.Windows.Forms.TabPage
-    End Class
 End Namespace
 
 Namespace C1.Win.C1Ribbon

@@ -410,7 +410,7 @@ Namespace Foxtable.WinForm
     End Class
 
     Public Class TabPage
-        Inherits C1.Win.C1Command.C1DockingTabPage
+        Inherits SWF.TabPage
         Implements Control
         Public TabBackColor As Color
         Public TabBackColorSelected As Color
@@ -516,13 +516,8 @@ Namespace Foxtable.WinForm
         End Property
     End Class
 
-    ''' <summary>What the tree nodes of the host can be seen as.</summary>
-    Public Class CustomTreeNodeProperty
-        Inherits SWF.TreeNode
-    End Class
-
     Public Class TreeNode
-        Inherits CustomTreeNodeProperty
+        Inherits SWF.TreeNode
 
         Public Shadows ReadOnly Property Nodes As TreeNodeCollection
             Get

@@ -416,7 +416,7 @@ Partial Module UserCode
   End Sub
 
   Public Sub AlOd2uuqtPvkKz7ey(ByVal e As Foxtable.ControlEventArgs)
-    Dim Chart = CType(e.Form.Controls("ChartCount"), Foxtable.WinForm.Chart)
+    Dim Chart As Foxtable.WinForm.Chart = e.Form.Controls("ChartCount")
     Chart.Print()
   End Sub
 

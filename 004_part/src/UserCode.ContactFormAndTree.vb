@@ -126,7 +126,7 @@ Partial Public Module UserCode
 
 
     Public Sub AufIaH8vwxSU0d6td(ByVal e As Foxtable.TreeViewEventArgs)
-        Dim NodeName = CType(e.Node, CustomTreeNodeProperty).Name
+        Dim NodeName = e.Node.Name
         ' Ordering by node type keeps rows of the same type together, then sorts by 节点索引.
         ' _Identify breaks ties so siblings keep a stable order between loads.
         Dim SQLStr As String = "Select  [节点编号], [节点名称] ,[节点类型] From {通讯录} Where [父节点编号] = " & NodeName & " Order By [节点类型],[节点索引],[_Identify]"
@@ -202,13 +202,13 @@ Partial Public Module UserCode
             '没有该菜单，退出
             If IsCMenu = False Then Exit Sub
 
-            Cmenu_add_contact = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("新增联系人"), Foxtable.RibbonMenu.ContextCommand)
-            Cmenu_del_contact = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("删除联系人"), Foxtable.RibbonMenu.ContextCommand)
-            Cmenu_add_folder = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("新增文件夹"), Foxtable.RibbonMenu.ContextCommand)
-            Cmenu_del_folder = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("删除文件夹"), Foxtable.RibbonMenu.ContextCommand)
-            Cmenu_renamedir = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("重命名"), Foxtable.RibbonMenu.ContextCommand)
-            Cmenu_updir = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("上移"), Foxtable.RibbonMenu.ContextCommand)
-            Cmenu_downdir = CType(OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("下移"), Foxtable.RibbonMenu.ContextCommand)
+            Cmenu_add_contact = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("新增联系人")
+            Cmenu_del_contact = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("删除联系人")
+            Cmenu_add_folder = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("新增文件夹")
+            Cmenu_del_folder = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("删除文件夹")
+            Cmenu_renamedir = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("重命名")
+            Cmenu_updir = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("上移")
+            Cmenu_downdir = OO_00oOO.ContextMenus.Items("通讯录目录树菜单").Items("下移")
 
             ' Nodes 0 and 1 are fixed roots, and their menus depend only on the number, not the
             ' row type.

@@ -576,7 +576,7 @@ Partial Public Module UserCode
         For j = 0 To TabControl1.TabPages.Count - 1
 
             '页签页标题
-            Dim T As String = CType(TabControl1.TabPages(j), C1.Win.C1Command.C1DockingTabPage).Text
+            Dim T As String = TabControl1.TabPages(j).Text
             Dim str As String = "系统词典_" & T
             Dim Tbl As Foxtable.Table
             ' 获取表控件
