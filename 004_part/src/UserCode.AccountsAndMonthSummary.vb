@@ -277,44 +277,28 @@ Partial Module UserCode
   ''' Disables all eight save and cancel buttons together.
   ''' </summary>
   Public Sub A2CZQVaZ6GpBd25KW(ByVal e As Foxtable.ControlEventArgs)
-    Dim btnSave As Foxtable.WinForm.Button = e.Form.Controls("Btn_保存")
-    Dim btnCancel As Foxtable.WinForm.Button = e.Form.Controls("Btn_取消")
-    Dim btnPSaveInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_个人信息保存")
-    Dim btnPCancelInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_个人信息取消")
-    Dim btnCSaveInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_公司信息保存")
-    Dim btnCCancelInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_公司信息取消")
-    Dim btnOSaveInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_其他信息保存")
-    Dim btnOCancelInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_其他信息取消")
-    btnSave.Enabled = False
-    btnCancel.Enabled = False
-    btnPSaveInfo.Enabled = False
-    btnPCancelInfo.Enabled = False
-    btnCSaveInfo.Enabled = False
-    btnCCancelInfo.Enabled = False
-    btnOSaveInfo.Enabled = False
-    btnOCancelInfo.Enabled = False
+    e.Form.Controls("Btn_保存").Enabled = False
+    e.Form.Controls("Btn_取消").Enabled = False
+    e.Form.Controls("Btn_个人信息保存").Enabled = False
+    e.Form.Controls("Btn_个人信息取消").Enabled = False
+    e.Form.Controls("Btn_公司信息保存").Enabled = False
+    e.Form.Controls("Btn_公司信息取消").Enabled = False
+    e.Form.Controls("Btn_其他信息保存").Enabled = False
+    e.Form.Controls("Btn_其他信息取消").Enabled = False
   End Sub
 
   ''' <summary>
   ''' Enables the same eight buttons together.
   ''' </summary>
   Public Sub AqPDvzR78fbFdgGsh(ByVal e As Foxtable.ControlEventArgs)
-    Dim btnSave As Foxtable.WinForm.Button = e.Form.Controls("Btn_保存")
-    Dim btnCancel As Foxtable.WinForm.Button = e.Form.Controls("Btn_取消")
-    Dim btnPSaveInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_个人信息保存")
-    Dim btnPCancelInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_个人信息取消")
-    Dim btnCSaveInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_公司信息保存")
-    Dim btnCCancelInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_公司信息取消")
-    Dim btnOSaveInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_其他信息保存")
-    Dim btnOCancelInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_其他信息取消")
-    btnSave.Enabled = True
-    btnCancel.Enabled = True
-    btnPSaveInfo.Enabled = True
-    btnPCancelInfo.Enabled = True
-    btnCSaveInfo.Enabled = True
-    btnCCancelInfo.Enabled = True
-    btnOSaveInfo.Enabled = True
-    btnOCancelInfo.Enabled = True
+    e.Form.Controls("Btn_保存").Enabled = True
+    e.Form.Controls("Btn_取消").Enabled = True
+    e.Form.Controls("Btn_个人信息保存").Enabled = True
+    e.Form.Controls("Btn_个人信息取消").Enabled = True
+    e.Form.Controls("Btn_公司信息保存").Enabled = True
+    e.Form.Controls("Btn_公司信息取消").Enabled = True
+    e.Form.Controls("Btn_其他信息保存").Enabled = True
+    e.Form.Controls("Btn_其他信息取消").Enabled = True
   End Sub
 
   ''' <summary>
@@ -394,16 +378,14 @@ Partial Module UserCode
     e.Form.Controls("Btn_删除").Visible = True
     e.Form.Controls("Btn_修改").Visible = True
 
-    Dim lv As Foxtable.WinForm.ListView = e.Form.Controls("LstViewAccount")
-    lv.Enabled = True
+    e.Form.Controls("LstViewAccount").Enabled = True
     Tables("账户名称").AllowEdit = False
 
   End Sub
 
   Public Sub AnyRRknSIDxEt0lwM(ByVal e As Foxtable.FormEventArgs)
-    Dim lblversion As Foxtable.WinForm.Label = e.Form.Controls("LblVersion")
     ' The label shows AppVersion and SoftVersion joined by one space.
-    lblversion.Text = Vars.Var("AppVersion") & " " & Vars.Var("SoftVersion")
+    e.Form.Controls("LblVersion").Text = Vars.Var("AppVersion") & " " & Vars.Var("SoftVersion")
 
   End Sub
 
@@ -450,15 +432,12 @@ Partial Module UserCode
   ''' </summary>
   Public Sub AEGz6WFlHG4S7UGMB(ByVal e As Foxtable.FormEventArgs)
     Dim tabControl As Foxtable.WinForm.TabControl = e.Form.Controls("备忘录搜索页面集合")
-    Dim tabC1 As C1.Win.C1Command.C1DockingTab = tabControl.BaseControl
-    With tabC1
-      Dim page As Foxtable.WinForm.TabPage
-      For Each page In tabControl.TabPages
-        page.TabBackColor = Color.White
-        ' The selected and unselected tabs share one colour.
-        page.TabBackColorSelected = Color.White
-      Next
-    End With
+    Dim page As Foxtable.WinForm.TabPage
+    For Each page In tabControl.TabPages
+      page.TabBackColor = Color.White
+      ' The selected and unselected tabs share one colour.
+      page.TabBackColorSelected = Color.White
+    Next
 
 
     Dim cbxColName As Foxtable.WinForm.ComboBox = e.Form.Controls("搜索字段组合框")
@@ -486,8 +465,7 @@ Partial Module UserCode
 
 
     '设置焦点
-    Dim txtKeyword As Foxtable.WinForm.TextBox = e.Form.Controls("搜索内容文本框")
-    txtKeyword.Select()
+    e.Form.Controls("搜索内容文本框").Select()
   End Sub
 
   Public Sub AHvnnt1UoUd6FoGt8(ByVal e As Foxtable.ControlEventArgs)

@@ -52,7 +52,6 @@ Partial Public Module UserCode
 
         combMonth.Value = today.Month
 
-        dim dat1 As Date = New Date(today.Year, today.Month, 1)
         dim tblName As string = "收支汇总表"
         OO_00oOO.Tables(tblName).AllowEdit = false
         ' Redraw stays suspended while formats change and must be resumed below, or the grid stops
@@ -103,8 +102,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AwZgqZ36r0H7VPcTC(e As Foxtable.ControlEventArgs)
-        Dim pname, pageName As String
-        pname = "系统测试"
+        Dim pageName As String
         pageName = "测试窗口"
 
         Dim tab1 As WinForm.TabControl
@@ -158,7 +156,6 @@ Partial Public Module UserCode
         dim result as DialogResult  = MessageBox.Show("确定要删除单位为["+name+"]的信息?","提示信息", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         if result = DialogResult.Yes then
             OO_00oOO.Tables("公司信息").Current.Delete()
-        Else
         End if
     End Sub
 
@@ -174,24 +171,16 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AfH3sC2heqqTNy1Ym(e As Foxtable.FormEventArgs)
-        Dim p1 As WinForm.ProgressBar = e.Form.Controls("PrgBar")
-        Dim lb1 As WinForm.Label = e.Form.Controls("Lbl_进度提示")
         ' Progress bar and its label are hidden when the form opens.
-        p1.Visible = False
-        lb1.Visible = False
+        e.Form.Controls("PrgBar").Visible = False
+        e.Form.Controls("Lbl_进度提示").Visible = False
     End Sub
 
     Public Sub AQpChDStd80LiIJ6u(e As Foxtable.FormEventArgs)
         Dim combField As WinForm.ComboBox
         Dim imgMap As ImageMap
-        Dim dockTab As C1DockingTab
         Dim tabCtl As WinForm.TabControl = e.Form.Controls("通讯录搜索页面集合")
-        dockTab = tabCtl.BaseControl
-        Dim txtFilter As WinForm.TextBox
         Dim page1 As WinForm.TabPage
-
-        With dockTab
-        End With
 
         For Each page1 In tabCtl.TabPages
             page1.TabBackColor = Color.White
@@ -221,8 +210,7 @@ Partial Public Module UserCode
         OO_00oOO.Tables("通讯录搜索_搜索结果表").Cols("节点类型").ImageMap = imgMap
         OO_00oOO.Tables("通讯录搜索_搜索结果表").ExtendLastCol = True
 
-        txtFilter = e.Form.Controls("Txt_姓名拼音筛选")
-        txtFilter.Select()
+        e.Form.Controls("Txt_姓名拼音筛选").Select()
     End Sub
 
     Public Sub ArRGNzmI0xEIZTWLP(e As Foxtable.FormEventArgs)
@@ -233,7 +221,6 @@ Partial Public Module UserCode
         dim colStr,  tblName As string
         dim txt1, txt2 as WinForm.TextBox
 
-        dim p1 as WinForm.SplitPanel = e.Form.Controls("SplitWin2").Panel1
         tblName = "家庭成员"
         OO_00oOO.Tables(tblName).DataTable.SysStyles("EmptyArea").BackColor = Color.Transparent
 
@@ -316,10 +303,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub Ah1U66MjWm3CnIRkO(e As Foxtable.ControlEventArgs)
-        Dim formName As String
-        formName = "系统词典"
-        ' Both coordinates are Integer.MaxValue.
-        OO_00oOO.Forms(formName).Show(2147483647,2147483647)
+        OO_00oOO.Forms("系统词典").Show(Int32.MaxValue, Int32.MaxValue)
     End Sub
 
     Public Sub AP0Tq0p0oTYYDtfnz(e As Foxtable.ControlEventArgs)
@@ -361,18 +345,16 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub ANlf6026vEbITRSvS(e As Foxtable.ControlEventArgs)
-        Dim f As WinForm.Form = e.Form
         Dim dlg As New OpenFileDialog()
         dlg.Filter = "Excel 97-2003文件(*.xls)|*.xls|Excel 2007文件(*.xlsx)|*.xlsx"
         If dlg.ShowDialog() = DialogResult.OK Then
-            f.Controls("Txt_导入文件").Text = dlg.FileName
+            e.Form.Controls("Txt_导入文件").Text = dlg.FileName
             ' The sheet choice and preview rows belonged to the previous file, so they are cleared
             ' when a new file is picked.
-            f.Controls("Comb_表单").Text = ""
-            f.Controls("TblImport").Table.DataTable.DataRows.Clear()
-            f.Controls("Comb_表单").Select()
+            e.Form.Controls("Comb_表单").Text = ""
+            e.Form.Controls("TblImport").Table.DataTable.DataRows.Clear()
+            e.Form.Controls("Comb_表单").Select()
         End if
-        f = Nothing
     End Sub
 
 End Module

@@ -282,8 +282,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AGgpU9FClbYYt355q(ByVal e As Foxtable.ControlEventArgs)
-        Dim TableName As String = "表列宽设置"
-        OO_00oOO.Forms(TableName).Show(Int32.MaxValue, Int32.MaxValue)
+        OO_00oOO.Forms("表列宽设置").Show(Int32.MaxValue, Int32.MaxValue)
     End Sub
 
     Public Sub Au4QlgZkcH7x2Cp6l(ByVal e As Foxtable.ControlEventArgs)
@@ -454,7 +453,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AT33BPJFC9Km7bVDG(ByVal e As Foxtable.ControlEventArgs)
-        Dim Txt_DTBName As Foxtable.WinForm.TextBox = e.Form.Controls("Txt_数据源名称"), MsAccessfiledlg As New OpenFileDialog
+        Dim MsAccessfiledlg As New OpenFileDialog
 
         ' Only .mdb files are offered. The chosen full path becomes the database name.
         MsAccessfiledlg.Filter = "Access文件|*.mdb"

@@ -17,8 +17,7 @@ Partial Public Module UserCode
         e.Form.Controls("Btn_增加").Visible = True ' 增加可见
         e.Form.Controls("Btn_删除").Visible = True ' 删除可见
         e.Form.Controls("Btn_修改").Visible = True ' 修改可见
-        Dim CmobItem As Foxtable.WinForm.ListView = e.Form.Controls("LstView_收入支出类型")
-        CmobItem.Enabled = True ' 置true
+        e.Form.Controls("LstView_收入支出类型").Enabled = True ' 置true
     End Sub
 
     Sub AaKhmKYBpDzj1WfkK(ByVal e As Foxtable.ControlEventArgs)
@@ -189,16 +188,14 @@ Partial Public Module UserCode
     End Sub
 
     Sub Aej2Z59nWfxdyjFBV(ByVal e As Foxtable.ControlEventArgs)
-        Dim TmpForm As Foxtable.WinForm.Form = e.Form
         ' Only a non-empty path is opened; otherwise the sheet list keeps its old items.
-        If TmpForm.Controls("Txt_导入文件").Value > "" Then
-            Dim TmpBook As New Foxtable.XLS.Book(TmpForm.Controls("Txt_导入文件").Value)
+        If e.Form.Controls("Txt_导入文件").Value > "" Then
+            Dim TmpBook As New Foxtable.XLS.Book(e.Form.Controls("Txt_导入文件").Value)
             e.Sender.Items.Clear()
             For I As Integer = 0 To TmpBook.Sheets.Count - 1
                 e.Sender.Items.Add(TmpBook.Sheets(I).Name)
             Next
         End If
-        TmpForm = Nothing
     End Sub
 
     Sub A8JqK8N8qhf6wOB3M(ByVal e As Foxtable.ControlEventArgs)
@@ -289,18 +286,12 @@ Partial Public Module UserCode
         e.Sender.WriteValue()
     End Sub
     Sub APCrEVwz1wr4sbniE(ByVal e As Foxtable.ControlEventArgs)
-        Dim TmpButton1 As Foxtable.WinForm.Button = e.Form.Controls("保存")
-        Dim TmpButton2 As Foxtable.WinForm.Button = e.Form.Controls("取消")
-        Dim TmpButton3 As Foxtable.WinForm.Button = e.Form.Controls("备忘录保存")
-        Dim TmpButton4 As Foxtable.WinForm.Button = e.Form.Controls("备忘录取消")
-        Dim TmpButton5 As Foxtable.WinForm.Button = e.Form.Controls("附加信息保存")
-        Dim TmpButton6 As Foxtable.WinForm.Button = e.Form.Controls("附件信息取消")
-        TmpButton1.Enabled = False '主信息按钮保存
-        TmpButton2.Enabled = False ' 主信息按钮取消
-        TmpButton3.Enabled = False '备忘录保存
-        TmpButton4.Enabled = False ' 备忘录取消
-        TmpButton5.Enabled = False '附加信息保存
-        TmpButton6.Enabled = False ' 附加信息取消
+        e.Form.Controls("保存").Enabled = False '主信息按钮保存
+        e.Form.Controls("取消").Enabled = False ' 主信息按钮取消
+        e.Form.Controls("备忘录保存").Enabled = False '备忘录保存
+        e.Form.Controls("备忘录取消").Enabled = False ' 备忘录取消
+        e.Form.Controls("附加信息保存").Enabled = False '附加信息保存
+        e.Form.Controls("附件信息取消").Enabled = False ' 附加信息取消
     End Sub
     Sub AV9QqjLBCFRDdMJmK(ByVal e As Foxtable.ControlEventArgs)
         Dim TmpBtn As Foxtable.WinForm.Button = e.Form.Controls("保存")
@@ -308,8 +299,7 @@ Partial Public Module UserCode
     End Sub
 
     Sub APRgurqFht7pJr9OR(ByVal e As Foxtable.ControlEventArgs)
-        Dim CmobItem As Foxtable.WinForm.ListView = e.Form.Controls("LstViewAccount")
-        CmobItem.Enabled = False ' 置false
+        e.Form.Controls("LstViewAccount").Enabled = False ' 置false
         OO_00oOO.Tables("账户名称").AllowEdit = True '可编辑
         ' The new row exists before the inputs are cleared, and its creation time is set below.
         Dim tempRow As Foxtable.Row = OO_00oOO.Tables("账户名称").AddNew
@@ -333,9 +323,7 @@ Partial Public Module UserCode
         tempRow("创建时间") = Now '赋创建时间
         OO_00oOO.Vars.Var("g_EditFlag") = 1 ' 设置编辑状态 1. 编辑
         ' 设置焦点
-        Dim mainForm As Foxtable.WinForm.TextBox
-        mainForm = e.Form.Controls("Txt_账户名称")
-        mainForm.Select()
+        e.Form.Controls("Txt_账户名称").Select()
     End Sub
 
     Sub ApiznWlNwqT8rnA5y(ByVal e As Foxtable.ControlEventArgs)

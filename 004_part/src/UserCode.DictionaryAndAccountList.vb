@@ -135,9 +135,6 @@ Partial Public Module UserCode
 
         table1 = Cmd.ExecuteReader
 
-        Dim ActiveColName As String = ""
-
-
         For Each dr In table1.DataRows
 
             ' Only rows marked visible become columns. The row loop below uses the same test, so
@@ -423,11 +420,7 @@ Partial Public Module UserCode
 
             '阳历
 
-            Dim newDate As DateTime
-
-            newDate = myLunar.SolarDate
-
-            DatePk_Solar.Value = newDate
+            DatePk_Solar.Value = myLunar.SolarDate
 
             ' Pushes the value to the bound field instead of waiting for the control to lose
             ' focus.
@@ -480,13 +473,9 @@ Partial Public Module UserCode
 
     Public Sub AGBqp2CMPHQTY913Q(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim Txt加载表 As Foxtable.WinForm.TextBox
-
         Dim FormTbl As String
 
-        Txt加载表 = e.Form.Controls("Txt_加载表")
-
-        FormTbl = Txt加载表.Value
+        FormTbl = e.Form.Controls("Txt_加载表").Value
 
 
         ' An empty table name does nothing.

@@ -41,9 +41,7 @@ Partial Public Module UserCode
 
     Public Sub AokEEZJlVOERRXqaN(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim m_Form As Foxtable.WinForm.Form
-        m_Form = Forms("系统开发工作台")
-        m_Form.Show(Int32.MaxValue, Int32.MaxValue)
+        Forms("系统开发工作台").Show(Int32.MaxValue, Int32.MaxValue)
         MainTable = Tables("通讯录")
     End Sub
 
@@ -171,11 +169,9 @@ Partial Public Module UserCode
         Dim dt As Foxtable.DataTable
         Dim sColHeaderWidth, strTableName As String
         Dim txtName, txtCode As Foxtable.WinForm.TextBox
-        Dim pan As Foxtable.WinForm.SplitPanel
         Dim rColumn As Foxtable.DataRow
 
         e.Form.Controls("SplitWin1").SplitterDistance = 60 '搜索布局边距
-        pan = e.Form.Controls("SplitWin2").Panel1
 
         '表格预处理
         strTableName = "货币类型"

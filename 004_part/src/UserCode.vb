@@ -94,11 +94,8 @@ g.Styles.EmptyArea.BackColor = Color.White
 '''EventName: 窗体销毁时 
 '''Arguments: Form 当前窗体
 '''</remarks>
-    Dim sp As Foxtable.WinForm.SplitPanel
 
       e.Form.Controls("SplitWin1").SplitterDistance = 60
-
-     sp = e.Form.Controls("SplitWin2").Panel1
 
     OO_00oOO.Tables("往来关系").DataTable.SysStyles("EmptyArea").BackColor = Color.Transparent
     ' Reloads only when a load filter is active, so the table ends up holding all rows again.
@@ -294,27 +291,12 @@ g.Styles.EmptyArea.BackColor = Color.White
 '''Event: Click
 '''Arguments: Form 当前窗体, Sender 事件源
 '''</remarks>
-    Dim 保存 As Foxtable.WinForm.Button
-    Dim 取消 As Foxtable.WinForm.Button
-    Dim 备忘录保存 As Foxtable.WinForm.Button
-    Dim 备忘录取消 As Foxtable.WinForm.Button
-
-    Dim 附加信息保存 As Foxtable.WinForm.Button
-    Dim 附件信息取消 As Foxtable.WinForm.Button
-
-    保存 = e.Form.Controls("保存")
-    取消 = e.Form.Controls("取消")
-    备忘录保存 = e.Form.Controls("备忘录保存")
-    备忘录取消 = e.Form.Controls("备忘录取消")
-    附加信息保存 = e.Form.Controls("附加信息保存")
-    附件信息取消 = e.Form.Controls("附件信息取消")
-
-    保存.Enabled = True
-    取消.Enabled = True
-    备忘录保存.Enabled = True
-    备忘录取消.Enabled = True
-    附加信息保存.Enabled = True
-    附件信息取消.Enabled = True
+    e.Form.Controls("保存").Enabled = True
+    e.Form.Controls("取消").Enabled = True
+    e.Form.Controls("备忘录保存").Enabled = True
+    e.Form.Controls("备忘录取消").Enabled = True
+    e.Form.Controls("附加信息保存").Enabled = True
+    e.Form.Controls("附件信息取消").Enabled = True
 
   End Sub
 #End Region
