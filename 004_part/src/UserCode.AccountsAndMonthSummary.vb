@@ -17,11 +17,11 @@ Partial Module UserCode
     treeNode = tree.SelectedNode
     If Not treeNode Is Nothing Then
       If e.Button = Windows.Forms.MouseButtons.Right Then
-        Dim nodeId As Integer, node As Foxtable.DataRow
+        Dim nodeId As Integer, nodeRow As Foxtable.DataRow
         ' The node's Name holds its 节点编号, so Name must be numeric for this conversion.
         nodeId = treeNode.Name	'节点编号
-        node = DataTables("备忘录").Find("节点编号 = " & nodeId)
-        If node Is Nothing Then
+        nodeRow = DataTables("备忘录").Find("节点编号 = " & nodeId)
+        If nodeRow Is Nothing Then
           MessageBox.Show("没有找到NodeID:" & nodeId)
           Exit Sub
         End If
@@ -49,8 +49,8 @@ Partial Module UserCode
         Dim menuDelFolder As Foxtable.RibbonMenu.ContextCommand = ContextMenus.Items("备忘录目录树菜单").Items("删除文件夹")
 
         Dim menuRename As Foxtable.RibbonMenu.ContextCommand = ContextMenus.Items("备忘录目录树菜单").Items("重命名")
-        Dim menuBack As Foxtable.RibbonMenu.ContextCommand = ContextMenus.Items("备忘录目录树菜单").Items("上移")
-        Dim menuNext As Foxtable.RibbonMenu.ContextCommand = ContextMenus.Items("备忘录目录树菜单").Items("下移")
+        Dim menuUp As Foxtable.RibbonMenu.ContextCommand = ContextMenus.Items("备忘录目录树菜单").Items("上移")
+        Dim menuDown As Foxtable.RibbonMenu.ContextCommand = ContextMenus.Items("备忘录目录树菜单").Items("下移")
         ' Node 0 allows only new memo and new folder, node 1 disables every item, and other nodes
         ' depend on 节点类型.
         Select Case nodeId	'点击父节点
@@ -62,8 +62,8 @@ Partial Module UserCode
             menuDelFolder.Enabled = False
 
             menuRename.Enabled = False
-            menuBack.Enabled = False
-            menuNext.Enabled = False
+            menuUp.Enabled = False
+            menuDown.Enabled = False
           Case 1
             '收件箱根节点
             menuNewMemo.Enabled = False
@@ -73,12 +73,12 @@ Partial Module UserCode
             menuDelFolder.Enabled = False
 
             menuRename.Enabled = False
-            menuBack.Enabled = False
-            menuNext.Enabled = False
+            menuUp.Enabled = False
+            menuDown.Enabled = False
           Case Else
             ' 节点类型 "0" is a folder, matching the folder icon mapped to "0" in the memo search
             ' grid, and any other value is a note.
-            If node("节点类型") = "0" Then
+            If nodeRow("节点类型") = "0" Then
               menuNewMemo.Enabled = True
               menuDelMemo.Enabled = False
 
@@ -88,15 +88,15 @@ Partial Module UserCode
 
               '上移
               If treeNode.Index > 0 Then
-                menuBack.Enabled = True
+                menuUp.Enabled = True
               Else
-                menuBack.Enabled = False
+                menuUp.Enabled = False
               End If
               '下移
               If treeNode.Index < treeNode.ParentNode.Nodes.Count - 1 AndAlso treeNode.ParentNode.Nodes.Count > 1 Then
-                menuNext.Enabled = True
+                menuDown.Enabled = True
               Else
-                menuNext.Enabled = False
+                menuDown.Enabled = False
               End If
             Else	'点击文件
               menuNewMemo.Enabled = False
@@ -107,15 +107,15 @@ Partial Module UserCode
 
               '上移
               If treeNode.Index > 0 Then
-                menuBack.Enabled = True
+                menuUp.Enabled = True
               Else
-                menuBack.Enabled = False
+                menuUp.Enabled = False
               End If
               '下移
               If treeNode.Index < treeNode.ParentNode.Nodes.Count - 1 AndAlso treeNode.ParentNode.Nodes.Count > 1 Then
-                menuNext.Enabled = True
+                menuDown.Enabled = True
               Else
-                menuNext.Enabled = False
+                menuDown.Enabled = False
               End If
             End If
         End Select
@@ -127,8 +127,8 @@ Partial Module UserCode
   End Sub
 
   Public Sub AmgiaHxEvcr4Y2mzc(ByVal e As Foxtable.ControlEventArgs)
-    Dim btnClose As Foxtable.WinForm.Button = e.Form.Controls("取消")
-    btnClose.PerformClick()
+    Dim btnCancel As Foxtable.WinForm.Button = e.Form.Controls("取消")
+    btnCancel.PerformClick()
   End Sub
 
   Public Sub AgkXSFYbcLYXxD0qm(ByVal e As Foxtable.ControlEventArgs)
@@ -310,8 +310,8 @@ Partial Module UserCode
     Dim comb_月 As Foxtable.WinForm.ComboBox = e.Form.Controls("Comb_月")
     Dim btnSetData As Foxtable.WinForm.Button
     Dim btnFilterData As Foxtable.WinForm.Button
-    Dim btnInfo As Foxtable.WinForm.Button
     Dim btnCount As Foxtable.WinForm.Button
+    Dim btnCreateTable As Foxtable.WinForm.Button
 
     Dim btnPie1 As Foxtable.WinForm.Button
     Dim btnPie As Foxtable.WinForm.Button
@@ -323,8 +323,8 @@ Partial Module UserCode
     End If
     btnSetData = e.Form.Controls("Btn_数据设置")
     btnFilterData = e.Form.Controls("Btn_数据筛选")
-    btnInfo = e.Form.Controls("Btn_数据统计")
-    btnCount = e.Form.Controls("Btn_生成统计表")
+    btnCount = e.Form.Controls("Btn_数据统计")
+    btnCreateTable = e.Form.Controls("Btn_生成统计表")
     btnPie = e.Form.Controls("Btn_生成饼图")
 
     btnPie1 = e.Form.Controls("Btn_生成饼图1")
@@ -335,8 +335,8 @@ Partial Module UserCode
 
     btnSetData.PerformClick()
     btnFilterData.PerformClick()
+    btnCreateTable.PerformClick()
     btnCount.PerformClick()
-    btnInfo.PerformClick()
     btnPie.PerformClick()
 
     btnPie1.PerformClick()
@@ -353,8 +353,8 @@ Partial Module UserCode
   End Sub
 
   Public Sub AFuZi3VijZwxE3Ubf(ByVal e As Foxtable.ControlEventArgs)
-    Dim btnClose As Foxtable.WinForm.Button = e.Form.Controls("Btn_取消")
-    btnClose.PerformClick()
+    Dim btnCancel As Foxtable.WinForm.Button = e.Form.Controls("Btn_取消")
+    btnCancel.PerformClick()
   End Sub
 
   ''' <summary>
@@ -411,14 +411,14 @@ Partial Module UserCode
       Return
     End If
     Dim btnFilterData As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据筛选")
-    Dim btnInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据统计")
-    Dim btnCount As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成统计表")
+    Dim btnCount As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据统计")
+    Dim btnCreateTable As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成统计表")
     Dim btnPie As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成饼图")
     Dim btnPie1 As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成饼图1")
     e.Form.StopRedraw()
     btnFilterData.PerformClick()
-    btnInfo.PerformClick()
     btnCount.PerformClick()
+    btnCreateTable.PerformClick()
     btnPie.PerformClick()
     btnPie1.PerformClick()
     e.Form.ResumeRedraw()
@@ -473,14 +473,14 @@ Partial Module UserCode
       Return
     End If
     Dim btnFilterData As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据筛选")
-    Dim btnInfo As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据统计")
-    Dim btnCount As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成统计表")
+    Dim btnCount As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据统计")
+    Dim btnCreateTable As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成统计表")
     Dim btnPie As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成饼图")
     Dim btnPie1 As Foxtable.WinForm.Button = e.Form.Controls("Btn_生成饼图1")
     e.Form.StopRedraw()
     btnFilterData.PerformClick()
-    btnInfo.PerformClick()
     btnCount.PerformClick()
+    btnCreateTable.PerformClick()
     btnPie.PerformClick()
     btnPie1.PerformClick()
     e.Form.ResumeRedraw()

@@ -219,7 +219,7 @@ Partial Public Module UserCode
         dim sql1 as Foxtable.SQLCommand
         dim dt1 as Foxtable.DataTable
         dim colStr,  tblName As string
-        dim txt1, txt2 as WinForm.TextBox
+        dim txtCreateTime, txtUpdateTime as WinForm.TextBox
 
         tblName = "家庭成员"
         OO_00oOO.Tables(tblName).DataTable.SysStyles("EmptyArea").BackColor = Color.Transparent
@@ -264,10 +264,10 @@ Partial Public Module UserCode
         e.Form.Controls("Txt_更新时间").Enabled = False
 
 
-        txt1 =e.Form.Controls("Txt_创建时间")
-        txt2 =e.Form.Controls("Txt_更新时间")
-        txt1.FormatString  = "yyyy年MM月dd日 HH:mm:ss"
-        txt2.FormatString  = "yyyy年MM月dd日 HH:mm:ss"
+        txtCreateTime =e.Form.Controls("Txt_创建时间")
+        txtUpdateTime =e.Form.Controls("Txt_更新时间")
+        txtCreateTime.FormatString  = "yyyy年MM月dd日 HH:mm:ss"
+        txtUpdateTime.FormatString  = "yyyy年MM月dd日 HH:mm:ss"
         OO_00oOO.Tables(tblName).DataTable.DataCols("创建时间").SetFormat("yyyy年MM月dd日 HH:mm:ss")
         OO_00oOO.Tables(tblName).DataTable.DataCols("更新时间").SetFormat("yyyy年MM月dd日 HH:mm:ss")
         OO_00oOO.Tables(tblName).DataTable.DataCols("生日").SetFormat("yyyy年MM月dd日")
@@ -297,8 +297,8 @@ Partial Public Module UserCode
     Public Sub AbwWGO2bToQEt6C7n(e As Foxtable.ControlEventArgs)
         ' The filter runs only when a value has been chosen.
         if e.Sender.Value IsNot Nothing then
-            Dim btn1 As WinForm.Button = e.Form.Controls("Btn_数据筛选")
-            btn1.PerformClick()
+            Dim btnFilter As WinForm.Button = e.Form.Controls("Btn_数据筛选")
+            btnFilter.PerformClick()
         End if
     End Sub
 
@@ -332,14 +332,14 @@ Partial Public Module UserCode
 
     Public Sub ANNNhMRC6CjEd3XhQ(e As Foxtable.ControlEventArgs)
         if e.Sender.Value IsNot Nothing then
-            Dim btn1, btn2 As WinForm.Button
-            btn1 = e.Form.Controls("Btn_数据筛选")
-            btn2 = e.Form.Controls("Btn_数据统计")
+            Dim btnFilter, btnCount As WinForm.Button
+            btnFilter = e.Form.Controls("Btn_数据筛选")
+            btnCount = e.Form.Controls("Btn_数据统计")
             ' Redraw is suspended around both clicks so the form repaints once, after filtering
             ' and then statistics.
             e.Form.StopRedraw()
-            btn1.PerformClick()
-            btn2.PerformClick()
+            btnFilter.PerformClick()
+            btnCount.PerformClick()
             e.Form.ResumeRedraw()
         End if
     End Sub

@@ -86,10 +86,10 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AvC1uKuxT62PACxUp(ByVal e As Foxtable.ControlEventArgs)
-        Dim Tab_313 As Foxtable.WinForm.TabControl = e.Form.Controls("Tab_页签")
+        Dim Tab_页签 As Foxtable.WinForm.TabControl = e.Form.Controls("Tab_页签")
         Dim CurTabName As String, DTBName As String
 
-        CurTabName = Tab_313.SelectedPage.Text
+        CurTabName = Tab_页签.SelectedPage.Text
 
         DTBName = "系统词典_" & CurTabName
 
@@ -99,8 +99,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AYankW7xhZkyjpd3Z(ByVal e As Foxtable.ControlEventArgs)
-        Dim Btn_确定 As Foxtable.WinForm.Button = e.Form.Controls("保存")
-        Btn_确定.PerformClick()
+        Dim Btn_保存 As Foxtable.WinForm.Button = e.Form.Controls("保存")
+        Btn_保存.PerformClick()
 
     End Sub
 
@@ -468,8 +468,8 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AztPgGt2mF6Kio8Ys(ByVal e As Foxtable.ControlEventArgs)
-        Dim Btn_Close As Foxtable.WinForm.Button = e.Form.Controls("取消")
-        Btn_Close.PerformClick()
+        Dim Btn_Cancel As Foxtable.WinForm.Button = e.Form.Controls("取消")
+        Btn_Cancel.PerformClick()
     End Sub
 
     Public Sub AmSedVrrZt6Zl6GY9(ByVal e As Foxtable.FormEventArgs)

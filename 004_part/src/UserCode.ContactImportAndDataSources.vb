@@ -21,13 +21,13 @@ Partial Public Module UserCode
     End Sub
 
     Sub AaKhmKYBpDzj1WfkK(ByVal e As Foxtable.ControlEventArgs)
-        Dim formulaChart As Foxtable.WinForm.Chart = e.Form.Controls("ChartType")
-        formulaChart.Print(False, True)
+        Dim ChartType As Foxtable.WinForm.Chart = e.Form.Controls("ChartType")
+        ChartType.Print(False, True)
     End Sub
 
     Sub AqQl1BPcUhZe633En(ByVal e As Foxtable.ControlEventArgs)
-        Dim formulaChart As Foxtable.WinForm.Chart = e.Form.Controls("ChartBaseCount")
-        formulaChart.Print(False, True)
+        Dim ChartBaseCount As Foxtable.WinForm.Chart = e.Form.Controls("ChartBaseCount")
+        ChartBaseCount.Print(False, True)
     End Sub
 
     Sub AS0eaA7mz0fwJ6aXh(ByVal e As Foxtable.ControlEventArgs)
@@ -108,26 +108,26 @@ Partial Public Module UserCode
     Sub ACA1LPOfu7e7n2oV7(ByVal e As Foxtable.ControlEventArgs)
         ' Without this check, Index - 1 would address row -1 on the first row.
         If OO_00oOO.CurrentTable.Position = 0 Then Exit Sub '第一行不能再上移
-        Dim NewRow = OO_00oOO.CurrentTable.Current
+        Dim CurRow = OO_00oOO.CurrentTable.Current
         Dim UpRow = OO_00oOO.CurrentTable.Rows(OO_00oOO.CurrentTable.Current.Index - 1)
-        Dim Tmp1 As String = UpRow("列名")
-        Dim Tmp2 As String = UpRow("列标题")
-        Dim Tmp3 As Boolean = UpRow("显隐")
-        Dim Tmp4 As Integer = UpRow("宽度")
+        Dim colName As String = UpRow("列名")
+        Dim caption As String = UpRow("列标题")
+        Dim visible As Boolean = UpRow("显隐")
+        Dim width As Integer = UpRow("宽度")
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         '''下行数据复制到上行
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        UpRow("列名") = NewRow("列名")
-        UpRow("列标题") = NewRow("列标题")
-        UpRow("显隐") = NewRow("显隐")
-        UpRow("宽度") = NewRow("宽度")
+        UpRow("列名") = CurRow("列名")
+        UpRow("列标题") = CurRow("列标题")
+        UpRow("显隐") = CurRow("显隐")
+        UpRow("宽度") = CurRow("宽度")
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         '''上行数据复制到下行
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        NewRow("列名") = Tmp1
-        NewRow("列标题") = Tmp2
-        NewRow("显隐") = Tmp3
-        NewRow("宽度") = Tmp4
+        CurRow("列名") = colName
+        CurRow("列标题") = caption
+        CurRow("显隐") = visible
+        CurRow("宽度") = width
         ''''''&当前行上移'''''''
         OO_00oOO.CurrentTable.Position -= 1
         OO_00oOO.CurrentTable.DataTable.Save()
@@ -203,13 +203,13 @@ Partial Public Module UserCode
         Dim TmpStr As String = CStr(com.SelectedValue)
         ' If() turns an empty selection into an empty name, and doubled quotes keep a name with an
         ' apostrophe from breaking the filter.
-        Dim NextRow As DataRow = OO_00oOO.DataTables("公司信息").Find("单位名='" & If(TmpStr, "").Replace("'", "''") & "'", "")
-        If NextRow IsNot Nothing Then
+        Dim CompanyRow As DataRow = OO_00oOO.DataTables("公司信息").Find("单位名='" & If(TmpStr, "").Replace("'", "''") & "'", "")
+        If CompanyRow IsNot Nothing Then
             Dim Col As Foxtable.DataCol
             For Each Col In OO_00oOO.DataTables("公司信息").DataCols
                 ' Copies every 公司信息 column by name, so the current table needs a column with each
                 ' of those names.
-                OO_00oOO.CurrentTable.Current(Col.Name) = NextRow(Col.Name)
+                OO_00oOO.CurrentTable.Current(Col.Name) = CompanyRow(Col.Name)
             Next
         End If
     End Sub
@@ -272,9 +272,9 @@ Partial Public Module UserCode
         OO_00oOO.Tables("通讯录").ExtendLastCol = True
         OO_00oOO.DataTables("通讯录").SysStyles("EmptyArea").BackColor = Color.White
         Dim CreateTimeTextbox As Foxtable.WinForm.TextBox = e.Form.Controls("Txt_创建日期")
-        Dim ComTimeTextBox As Foxtable.WinForm.TextBox = e.Form.Controls("Txt_更新日期")
+        Dim UpdateTimeTextBox As Foxtable.WinForm.TextBox = e.Form.Controls("Txt_更新日期")
         CreateTimeTextbox.FormatString = "yyyy年MM月dd日 HH:mm:ss"
-        ComTimeTextBox.FormatString = "yyyy年MM月dd日 HH:mm:ss"
+        UpdateTimeTextBox.FormatString = "yyyy年MM月dd日 HH:mm:ss"
 
         e.Form.Controls("Tab_通讯录页面").BaseControl.BorderStyle = System.Windows.Forms.BorderStyle.None
         e.Form.Controls("Tbl_通讯录表").BaseControl.BorderStyle = System.Windows.Forms.BorderStyle.None

@@ -104,18 +104,18 @@ Partial Public Module UserCode
 
 
         ' 添加组
-        Dim lvGrp2 As Foxtable.WinForm.ListViewGroup
+        Dim lvGrp As Foxtable.WinForm.ListViewGroup
 
-        Dim strGrp2 As String
+        Dim strGrp As String
 
 
-        For Each strGrp2 In Foxtable.OO_00oOO.DataTables("词典").SQLGetValues("名称", "[类别]='基本账户'", "_SortKey")
+        For Each strGrp In Foxtable.OO_00oOO.DataTables("词典").SQLGetValues("名称", "[类别]='基本账户'", "_SortKey")
 
-            lvGrp2 = Lstview.Groups.Add
+            lvGrp = Lstview.Groups.Add
 
-            lvGrp2.Name = strGrp2
+            lvGrp.Name = strGrp
 
-            lvGrp2.Text = strGrp2
+            lvGrp.Text = strGrp
 
         Next
 
@@ -131,11 +131,11 @@ Partial Public Module UserCode
         ' Column order in the list follows _SortKey in the width settings for 账户名称.
         Cmd.CommandText = "Select * from {" & "表列宽设置" & "} Where [表名称]='账户名称'" & " Order By [_SortKey]"
 
-        Dim table1 As Foxtable.DataTable
+        Dim dtColWidth As Foxtable.DataTable
 
-        table1 = Cmd.ExecuteReader
+        dtColWidth = Cmd.ExecuteReader
 
-        For Each dr In table1.DataRows
+        For Each dr In dtColWidth.DataRows
 
             ' Only rows marked visible become columns. The row loop below uses the same test, so
             ' every cell key matches an added column.
@@ -150,16 +150,16 @@ Partial Public Module UserCode
 
         Next
 
-        Dim item1 As Foxtable.DataRow
+        Dim drAccount As Foxtable.DataRow
         Dim item As Foxtable.DataRow
         Dim rowLstv As Foxtable.WinForm.ListViewRow
 
 
-        For Each item1 In Foxtable.OO_00oOO.DataTables("账户名称").DataRows
+        For Each drAccount In Foxtable.OO_00oOO.DataTables("账户名称").DataRows
 
             rowLstv = Lstview.Rows.Add
 
-            For Each item In table1.DataRows
+            For Each item In dtColWidth.DataRows
 
                 If item("显隐") = True Then
 
@@ -169,15 +169,15 @@ Partial Public Module UserCode
                     ' 1,234.50 with that culture's symbol.
                     If 列名 = "初始金额" OrElse 列名 = "当前金额" Then
 
-                        rowLstv(item("列名")) = Format(item1.Item(item("列名")), "C")
+                        rowLstv(item("列名")) = Format(drAccount.Item(item("列名")), "C")
 
                     ElseIf 列名 = "创建时间" OrElse 列名 = "更新时间" Then
 
-                        rowLstv(item("列名")) = Format(item1.Item(item("列名")), "yyyy年MM月dd日 HH:mm:ss")
+                        rowLstv(item("列名")) = Format(drAccount.Item(item("列名")), "yyyy年MM月dd日 HH:mm:ss")
 
                     Else
 
-                        rowLstv(item("列名")) = item1.Item(item("列名"))
+                        rowLstv(item("列名")) = drAccount.Item(item("列名"))
 
                     End If
 
@@ -187,11 +187,11 @@ Partial Public Module UserCode
             Next
 
             ' Keeps the source DataRow on the list row.
-            rowLstv.Tag = item1
+            rowLstv.Tag = drAccount
 
             ' Puts the row into the group whose name equals its 基本账户 value. Groups come from the
             ' 词典 entries of that category.
-            rowLstv.Group = item1.Item("基本账户")
+            rowLstv.Group = drAccount.Item("基本账户")
 
 
         Next
@@ -216,15 +216,15 @@ Partial Public Module UserCode
 
         e.Form.Controls("Txt_备注").Enabled = False
 
-        Dim TBox1 As Foxtable.WinForm.TextBox
-        Dim TBox2 As Foxtable.WinForm.TextBox
+        Dim Txt_初始金额 As Foxtable.WinForm.TextBox
+        Dim Txt_当前金额 As Foxtable.WinForm.TextBox
 
 
-        TBox1 = e.Form.Controls("Txt_初始金额")
-        TBox2 = e.Form.Controls("Txt_当前金额")
+        Txt_初始金额 = e.Form.Controls("Txt_初始金额")
+        Txt_当前金额 = e.Form.Controls("Txt_当前金额")
 
-        TBox1.FormatString = "C"
-        TBox2.FormatString = "C"
+        Txt_初始金额.FormatString = "C"
+        Txt_当前金额.FormatString = "C"
 
         Lstview.ResumeRedraw()
 
@@ -404,9 +404,9 @@ Partial Public Module UserCode
 
         DatePk_Solar = e.Form.Controls("阳历生日日期控件")
 
-        Dim ChkBox_LuYue As Foxtable.WinForm.CheckBox
+        Dim ChkBox_闰月 As Foxtable.WinForm.CheckBox
 
-        ChkBox_LuYue = e.Form.Controls("ChkBox_闰月")
+        ChkBox_闰月 = e.Form.Controls("ChkBox_闰月")
 
         Dim SolarDateValue As DateTime
 
@@ -416,7 +416,7 @@ Partial Public Module UserCode
 
             ' The parsed year, month and day are passed as a lunar date with the leap-month flag.
             ' SolarDate then gives the matching solar date.
-            Dim myLunar As New Foxtable.Lunar(SolarDateValue.Year, SolarDateValue.Month, SolarDateValue.Day, ChkBox_LuYue.Checked)
+            Dim myLunar As New Foxtable.Lunar(SolarDateValue.Year, SolarDateValue.Month, SolarDateValue.Day, ChkBox_闰月.Checked)
 
             '阳历
 
@@ -506,8 +506,8 @@ Partial Public Module UserCode
 
             Dim Dr1 As Foxtable.Row
             Dim Dr2 As Foxtable.Row
-            Dim Col1 As String
-            Dim Col2 As String
+            Dim str类别 As String
+            Dim str名称 As String
 
 
             Dr1 = Foxtable.OO_00oOO.CurrentTable.Current
@@ -516,9 +516,9 @@ Partial Public Module UserCode
             ' Position for the swap to hit the neighbour shown below.
             Dr2 = Foxtable.OO_00oOO.CurrentTable.Rows(Foxtable.OO_00oOO.CurrentTable.Current.Index + 1)
 
-            Col1 = Dr2.Item("类别")
+            str类别 = Dr2.Item("类别")
 
-            Col2 = Dr2.Item("名称")
+            str名称 = Dr2.Item("名称")
 
             ' Only 类别 and 名称 are swapped. The rows and their other columns, such as _SortKey, stay
             ' where they are, so the entry moves down without re-sorting.
@@ -526,9 +526,9 @@ Partial Public Module UserCode
 
             Dr2.Item("名称") = Dr1.Item("名称")
 
-            Dr1.Item("类别") = Col1
+            Dr1.Item("类别") = str类别
 
-            Dr1.Item("名称") = Col2
+            Dr1.Item("名称") = str名称
 
             ' Moves the cursor along with the entry, so repeated clicks keep pushing the same
             ' entry down.

@@ -47,7 +47,7 @@ Partial Public Module UserCode
 
     Public Sub A8SFjYWzrMzHH628r(ByVal e As Foxtable.ControlEventArgs)
 
-        Dim r, r1 As Row, s_away, s_tn As String
+        Dim r, r1 As Row, s_类别, s_名称 As String
 
         ' The first row has no row above it, and this guard keeps Rows(-1) from being read.
         If CurrentTable.Position = 0 Then Return
@@ -56,12 +56,12 @@ Partial Public Module UserCode
         ' Only 类别 and 名称 are swapped with the row above, and other columns stay in place. Position
         ' then moves up to follow the moved values.
         r1 = CurrentTable.Rows(CurrentTable.Current.Index - 1)
-        s_away = r1("类别")
-        s_tn = r1("名称")
+        s_类别 = r1("类别")
+        s_名称 = r1("名称")
         r1("类别") = r("类别")
         r1("名称") = r("名称")
-        r("类别") = s_away
-        r("名称") = s_tn
+        r("类别") = s_类别
+        r("名称") = s_名称
         CurrentTable.Position -= 1
     End Sub
 
@@ -141,12 +141,12 @@ Partial Public Module UserCode
     Public Sub AGrQluLq5pYp2S1KQ(ByVal e As Foxtable.ControlEventArgs)
 
         Dim btnSearch As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据筛选")
-        Dim btnEdit As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据统计")
+        Dim btnCount As Foxtable.WinForm.Button = e.Form.Controls("Btn_数据统计")
 
         ' Filtering runs before statistics, with a single repaint at the end. Keep this order.
         e.Form.StopRedraw()
         btnSearch.PerformClick()
-        btnEdit.PerformClick()
+        btnCount.PerformClick()
         e.Form.ResumeRedraw()
 
     End Sub
@@ -168,7 +168,7 @@ Partial Public Module UserCode
         Dim sqlCmd As Foxtable.SQLCommand
         Dim dt As Foxtable.DataTable
         Dim sColHeaderWidth, strTableName As String
-        Dim txtName, txtCode As Foxtable.WinForm.TextBox
+        Dim txtCreateTime, txtUpdateTime As Foxtable.WinForm.TextBox
         Dim rColumn As Foxtable.DataRow
 
         e.Form.Controls("SplitWin1").SplitterDistance = 60 '搜索布局边距
@@ -210,11 +210,11 @@ Partial Public Module UserCode
         e.Form.Controls("Txt_创建时间").Enabled = False
         e.Form.Controls("Txt_更新时间").Enabled = False
 
-        txtName = e.Form.Controls("Txt_创建时间")
-        txtCode = e.Form.Controls("Txt_更新时间")
+        txtCreateTime = e.Form.Controls("Txt_创建时间")
+        txtUpdateTime = e.Form.Controls("Txt_更新时间")
         '设置只读模式下控件显示方式
-        txtName.FormatString = "yyyy年MM月dd日 HH:mm:ss" '设置文本框时间格式
-        txtCode.FormatString = "yyyy年MM月dd日 HH:mm:ss" '设置文本框时间格式
+        txtCreateTime.FormatString = "yyyy年MM月dd日 HH:mm:ss" '设置文本框时间格式
+        txtUpdateTime.FormatString = "yyyy年MM月dd日 HH:mm:ss" '设置文本框时间格式
         '表格属性
         Tables(strTableName).DataTable.DataCols("创建时间").SetFormat("yyyy年MM月dd日 HH:mm:ss")
         Tables(strTableName).DataTable.DataCols("更新时间").SetFormat("yyyy年MM月dd日 HH:mm:ss")

@@ -39,10 +39,10 @@ e.Form.Controls("SplitWin12").SplitterDistance = 400
 e.Form.Controls("SplitWin13").SplitterDistance = 400
 
 Dim Comb_Year As Foxtable.WinForm.ComboBox = e.Form.Controls("Comb_年份")
-Dim Date_Enjoy As Date
+Dim Date_Today As Date
 Comb_Year.Items.Clear()
-Date_Enjoy = Date.Today
-Dim Year_Now As Integer = Date_Enjoy.Year
+Date_Today = Date.Today
+Dim Year_Now As Integer = Date_Today.Year
 
 Dim I As Integer
 ' If the current year is Y, the list holds Y-5 through Y+3, nine entries.
