@@ -33,11 +33,11 @@ Public Module UserCode
                     DataTables("账户名称").LoadFilter = ""
                     DataTables("账户名称").Load(True, Nothing)
                 End If
-                Dim drCost As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
+                Dim drAccount As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
                 ' If the entry's account is not found, nothing is adjusted, including the
                 ' receiving side of a type 4 entry.
-                If drCost IsNot Nothing
-                    Dim curMoney As Double = drCost("当前金额")
+                If drAccount IsNot Nothing
+                    Dim curMoney As Double = drAccount("当前金额")
                     Dim result As Double
                     Dim incomeOrExpense = e.DataRow("流水账类型")
                     ' For example, a balance of 100 with type 1 and 支出 30 becomes 70.
@@ -52,17 +52,17 @@ Public Module UserCode
                     ElseIf incomeOrExpense = 4
                         result = curMoney - e.DataRow("支出")
                     End If
-                    drCost("当前金额") = result
-                    drCost.Save
+                    drAccount("当前金额") = result
+                    drAccount.Save
                     ' Second leg of type 4: if 支出 50 leaves account A and 收入 50 goes to B, then A
                     ' drops by 50 and B rises by 50.
                     If e.DataRow("流水账类型") = 4
-                        drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
-                        If drCost IsNot Nothing
-                            curMoney = drCost("当前金额")
+                        drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
+                        If drAccount IsNot Nothing
+                            curMoney = drAccount("当前金额")
                             result = curMoney + e.DataRow("收入")
-                            drCost("当前金额") = result
-                            drCost.Save
+                            drAccount("当前金额") = result
+                            drAccount.Save
                         End If
                     End If
                 End If
@@ -99,91 +99,91 @@ Public Module UserCode
                 If Not Tables("账户名称").AllowEdit Then
                     Tables("账户名称").AllowEdit = True
                 End If
-                Dim drCost As Foxtable.DataRow
+                Dim drAccount As Foxtable.DataRow
                 Dim moneyDif As Double
                 Select Case e.DataRow("流水账类型")
                     Case 0,2
                         If e.DataCol.Name = "收入" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing
                                 ' Only the difference is applied. For example, 收入 changing from
                                 ' 200 to 250 adds 50. The account row is not saved here; the save
                                 ' in BeforeSaveDataRow persists it.
                                 moneyDif = e.NewValue - e.OldValue
-                                drCost("当前金额") += moneyDif
+                                drAccount("当前金额") += moneyDif
                             End If
                         End If
                         ' Moving the entry to another account takes its whole 收入 off the old
                         ' account and puts it on the new one.
                         If e.DataCol.Name = "账户名称" Then
                             moneyDif = CDbl(e.DataRow("收入"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing
-                                drCost("当前金额") -= moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing
+                                drAccount("当前金额") -= moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing
-                                drCost("当前金额") += moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing
+                                drAccount("当前金额") += moneyDif
                             End If
                         End If
                     ' Expense types mirror the income case with the signs reversed.
                     Case 1,3
                         If e.DataCol.Name = "支出" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
                                 moneyDif = e.NewValue - e.OldValue
-                                drCost("当前金额") -= moneyDif
+                                drAccount("当前金额") -= moneyDif
                             End If
                         End If
                         If e.DataCol.Name = "账户名称" Then
                             moneyDif = CDbl(e.DataRow("支出"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
-                                drCost("当前金额") += moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
+                                drAccount("当前金额") += moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
-                                drCost("当前金额") -= moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
+                                drAccount("当前金额") -= moneyDif
                             End If
                         End If
                     Case 4
                         If e.DataCol.Name = "支出" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
                                 moneyDif = e.NewValue - e.OldValue
-                                drCost("当前金额") -= moneyDif
+                                drAccount("当前金额") -= moneyDif
                             End If
                         End If
                         If e.DataCol.Name = "账户名称" Then
                             moneyDif = CDbl(e.DataRow("支出"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
-                                drCost("当前金额") += moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
+                                drAccount("当前金额") += moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
-                                drCost("当前金额") -= moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
+                                drAccount("当前金额") -= moneyDif
                             End If
                         End If
                         ' Receiving side of type 4, adjusted by the change in 收入.
                         If e.DataCol.Name = "收入" Then
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
                                 moneyDif = e.NewValue - e.OldValue
-                                drCost("当前金额") += moneyDif
+                                drAccount("当前金额") += moneyDif
                             End If
                         End If
                         ' Changing the receiving account moves the whole 收入 from the old receiver
                         ' to the new one.
                         If e.DataCol.Name = "收支基本类型" Then
                             moneyDif = CDbl(e.DataRow("收入"))
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
-                                drCost("当前金额") -= moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.OldValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
+                                drAccount("当前金额") -= moneyDif
                             End If
-                            drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
-                            If drCost IsNot Nothing Then
-                                drCost("当前金额") += moneyDif
+                            drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.NewValue & "", "'", "''") & "'", "", 0)
+                            If drAccount IsNot Nothing Then
+                                drAccount("当前金额") += moneyDif
                             End If
                         End If
                 End Select
@@ -218,9 +218,9 @@ Public Module UserCode
             DataTables("账户名称").LoadFilter = ""
             DataTables("账户名称").Load(True, Nothing)
         End If
-        Dim drCost As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
-        If drCost IsNot Nothing Then
-            Dim curMoney As Double = drCost("当前金额")
+        Dim drAccount As Foxtable.DataRow = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("账户名称") & "", "'", "''") & "'", "", 0)
+        If drAccount IsNot Nothing Then
+            Dim curMoney As Double = drAccount("当前金额")
             Dim result As Double
             Dim incomeOrExpense = e.DataRow("流水账类型")
             ' Reverses what BeforeSaveDataRow applied on add. For example, deleting a type 0 entry
@@ -237,16 +237,16 @@ Public Module UserCode
             ElseIf incomeOrExpense = 4
                 result = curMoney + e.DataRow("支出")
             End If
-            drCost("当前金额") = result
-            drCost.Save
+            drAccount("当前金额") = result
+            drAccount.Save
             ' Undo the receiving leg of a type 4 entry as well.
             If e.DataRow("流水账类型") = 4
-                drCost = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
-                If drCost IsNot Nothing
-                    curMoney = drCost("当前金额")
+                drAccount = DataTables("账户名称").Find("账户名称 = '" & Replace(e.DataRow("收支基本类型") & "", "'", "''") & "'", "", 0)
+                If drAccount IsNot Nothing
+                    curMoney = drAccount("当前金额")
                     result = curMoney - e.DataRow("收入")
-                    drCost("当前金额") = result
-                    drCost.Save
+                    drAccount("当前金额") = result
+                    drAccount.Save
                 End If
             End If
         End If
