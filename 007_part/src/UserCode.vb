@@ -25,8 +25,6 @@ Module UserCode
         Dim sqlTmp As Foxtable.SQLCommand
         Dim dtTmp As DataTable
         Dim drTmp As DataRow
-        Dim tvTmp As Foxtable.WinForm.TreeView
-        Dim nodeTmp As Foxtable.WinForm.TreeNode
 
         ' Sorting by 节点类型 puts folders (type "0") before leaf entries, and 节点索引 keeps their order
         ' within each group.
@@ -42,14 +40,12 @@ Module UserCode
             Return False
         End If
 
-        tvTmp = Forms("系统导航窗口").Controls("备忘录树")
-
         For Each drTmp In dtTmp.DataRows
             If drTmp("节点类型") = "0" Then
                 ' The node key is the row's 节点编号, which the delete and copy routines read back.
-                nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoFolderClose16.ico")
+                GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoFolderClose16.ico")
             Else
-                nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoClose16.ico")
+                GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "MemoClose16.ico")
             End If
 
         Next
@@ -423,7 +419,7 @@ Module UserCode
         FileSys.WriteAllText(strLogFileName, strInfoType, True)
         FileSys.WriteAllText(strLogFileName, strFnNameLine, True)
         FileSys.WriteAllText(strLogFileName, strFnNote, True)
-        FileSys.WriteAllText(strLogFileName, Chr(10) & Chr(13) & Chr(13) & Chr(10), True, System.Text.Encoding.ASCII)
+        FileSys.WriteAllText(strLogFileName, vbLf & vbCr & vbCr & vbLf, True, System.Text.Encoding.ASCII)
 
     End Function
 
@@ -542,8 +538,6 @@ Module UserCode
         Dim sqlTmp As Foxtable.SQLCommand
         Dim dtTmp As DataTable
         Dim drTmp As DataRow
-        Dim tvTmp As Foxtable.WinForm.TreeView
-        Dim nodeTmp As Foxtable.WinForm.TreeNode
 
         ' Folders (type "0") come first, then entries, each in 节点索引 order.
         strSQL = "Select  [节点编号], [节点名称] ,[节点类型] From {通讯录} Where [父节点编号] = " & nFatherNode & " Order By 节点类型,节点索引"
@@ -558,13 +552,11 @@ Module UserCode
             Return False
         End If
 
-        tvTmp = Forms("系统导航窗口").Controls("通讯录树")
-
         For Each drTmp In dtTmp.DataRows
             If drTmp("节点类型") = "0" Then
-                nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "AddrCloseFolder_16.ico")
+                GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "AddrCloseFolder_16.ico")
             Else
-                nodeTmp = GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "Man.ico")
+                GLNode.Nodes.Add(drTmp("节点编号"), drTmp("节点名称"), "Man.ico")
             End If
 
         Next

@@ -8,8 +8,8 @@ Public Sub PrepareEdit(ByVal e As RowColEventArgs)
     e.Cancel = True
 End Sub
 Public Sub DataColChanging(ByVal e As DataColEventArgs)
-    Dim bytb As WinForm.Button = Forms("备忘录管理").Controls("按钮可用")
-    bytb.PerformClick()
+    Dim btnValid As WinForm.Button = Forms("备忘录管理").Controls("按钮可用")
+    btnValid.PerformClick()
 End Sub
 Public Sub CurrentChanged(ByVal e As TableEventArgs)
     '当前行发生变化的代码,e.Table即为当前表格控件
@@ -52,8 +52,8 @@ Public Sub DoubleClick(ByVal e As RowColEventArgs)
     Functions.Execute("递归查找备忘录父节点", 节点编号)
     ' Expanding relies on the tree cursor set by the parent search, so this order matters.
     Functions.Execute("展开备忘录节点")
-    Dim bytOpenCurrentNode As WinForm.Button = Forms("备忘录管理").Controls("打开当前节点")
-    bytOpenCurrentNode.PerformClick()
+    Dim btnOpenCurrentNode As WinForm.Button = Forms("备忘录管理").Controls("打开当前节点")
+    btnOpenCurrentNode.PerformClick()
 
 End Sub
 Public Sub Click(ByVal e As RowColEventArgs)
@@ -87,11 +87,11 @@ Public Sub Click(ByVal e As RowColEventArgs)
 End Sub
 Public Sub KeyUp(ByVal e As Foxtable.KeyEventArgs)
     If e.KeyCode = Keys.Enter Then
-        Dim bytOpenCurrentNode As WinForm.Button = Forms("备忘录管理").Controls("打开当前节点")
-        bytOpenCurrentNode.PerformClick()
+        Dim btnOpenCurrentNode As WinForm.Button = Forms("备忘录管理").Controls("打开当前节点")
+        btnOpenCurrentNode.PerformClick()
     Else:
-        Dim bytNotValid As WinForm.Button = Forms("备忘录管理").Controls("按钮不可用")
-        Dim bytValid As WinForm.Button = Forms("备忘录管理").Controls("按钮可用")
+        Dim btnNotValid As WinForm.Button = Forms("备忘录管理").Controls("按钮不可用")
+        Dim btnValid As WinForm.Button = Forms("备忘录管理").Controls("按钮可用")
         Dim rtbMemoList As RichTextBox = Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
         Dim 节点编号 As Integer
         If Not e.Table.Current Is Nothing Then
@@ -114,9 +114,9 @@ Public Sub KeyUp(ByVal e As Foxtable.KeyEventArgs)
         If Tables("备忘录").Current IsNot Nothing Then '全选节点用窗体currentchanged，取消选中就用此处的点击事件
             ' A row with unsaved edits clicks 按钮不可用; any other state clicks 按钮可用.
             If Tables("备忘录").Current.DataRow.RowState = Foxtable.DataRowState.Modified Then
-                bytNotValid.PerformClick()
+                btnNotValid.PerformClick()
             Else:
-                bytValid.PerformClick()
+                btnValid.PerformClick()
             End If
         End If
 

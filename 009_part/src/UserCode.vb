@@ -10,7 +10,7 @@ Public Module UserCode
     End Sub
 
     Sub DataColChanging(ByVal e As Foxtable.DataColEventArgs)
-        Dim Btn_按钮可用 As Foxtable.WinForm.Button = DirectCast(Forms("通讯录管理").Controls("Btn_按钮可用"), Foxtable.WinForm.Button)
+        Dim Btn_按钮可用 As Foxtable.WinForm.Button = Forms("通讯录管理").Controls("Btn_按钮可用")
         ' Runs on every column value change, so the button's click fires once per changed cell.
         Btn_按钮可用.PerformClick()
 
@@ -27,13 +27,12 @@ Public Module UserCode
 
         Functions.Execute("递归查找父节点", 通讯录编号)
         Functions.Execute("展开通讯录节点")
-        Dim 打开当前节点 As Foxtable.WinForm.Button = DirectCast(Forms("通讯录管理").Controls("Btn_打开当前节点"), Foxtable.WinForm.Button)
+        Dim 打开当前节点 As Foxtable.WinForm.Button = Forms("通讯录管理").Controls("Btn_打开当前节点")
         打开当前节点.PerformClick()
     End Sub
 
     Sub Click(ByVal e As Foxtable.RowColEventArgs)
         Dim 通讯录编号 As Integer
-        Dim 通讯录树 As Foxtable.WinForm.TreeView = DirectCast(Forms("系统导航窗口").Controls("通讯录树"), Foxtable.WinForm.TreeView)
         If e.Table.Current IsNot Nothing Then
             通讯录编号 = e.Table.Current("节点编号")
         Else
@@ -57,7 +56,7 @@ Public Module UserCode
         Functions.Execute("展开通讯录节点")
         ' Every released key re-locates and expands the node; only Enter also opens it.
         If e.KeyCode = System.Windows.Forms.Keys.Enter Then
-            Dim 打开当前节点 As Foxtable.WinForm.Button = DirectCast(Forms("通讯录管理").Controls("Btn_打开当前节点"), Foxtable.WinForm.Button)
+            Dim 打开当前节点 As Foxtable.WinForm.Button = Forms("通讯录管理").Controls("Btn_打开当前节点")
             打开当前节点.PerformClick()
         End If
 
