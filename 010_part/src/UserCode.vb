@@ -260,10 +260,10 @@ Public Module UserCode
 	''' <summary>
 	''' Mid is 1-based. Characters 7-12 hold a yyMMdd date in a 15-digit number, and characters 7-14
 	''' hold yyyyMMdd in an 18-digit one. Parsing follows the current culture. Any other length or
-	''' an invalid date leaves strBirth at DateTime.MinValue, which is returned.
+	''' an invalid date leaves dtBirth at DateTime.MinValue, which is returned.
 	''' </summary>
 	Public Function ReadBirthDay(ByVal strNo As String) As DateTime
-	        Dim strBirth As DateTime
+	        Dim dtBirth As DateTime
 	        Dim strDate(4) As String
 	        Dim strDate2(4) As String       '//年月日字符串数组
 	        If Len(strNo) = 15 Then         '//检查身份证号码是否为15位
@@ -278,7 +278,7 @@ Public Module UserCode
 	                strDate2(2) = Mid(strNo, 9, 2)
 	                strDate2(3) = "-"
 	                strDate2(4) = Mid(strNo, 11, 2)
-	                strBirth = DateTime.Parse(String.Concat(strDate2))        '//分割身份证得到生日
+	                dtBirth = DateTime.Parse(String.Concat(strDate2))        '//分割身份证得到生日
 	            End If
 	        ElseIf Len(strNo) = 18 Then     '// 检查身份证号码是否为18位
 	            strDate2(0) = Mid(strNo, 7, 4)
@@ -292,15 +292,15 @@ Public Module UserCode
 	                strDate(2) = Mid(strNo, 11, 2)      '//月
 	                strDate(3) = "-"                    '//征号
 	                strDate(4) = Mid(strNo, 13, 2)      '//日
-	                strBirth = DateTime.Parse(String.Concat(strDate))      '//分割身份证得到生日
+	                dtBirth = DateTime.Parse(String.Concat(strDate))      '//分割身份证得到生日
 	            End If
 	        End If
 	        ' A two-digit year can resolve into the future. Stepping back 100 years puts it in the
 	        ' past century.
-	        If strBirth > DateTime.Today Then
-	            strBirth = strBirth.AddYears(-100)
+	        If dtBirth > DateTime.Today Then
+	            dtBirth = dtBirth.AddYears(-100)
 	        End If
-	        ReadBirthDay=strBirth            '//返回生日
+	        ReadBirthDay=dtBirth            '//返回生日
 	        
 	End Function
 	
@@ -1099,36 +1099,36 @@ End Function
     ''' </summary>
     Public Function CUNUM(ByVal val As Integer) As String
     	
-    Dim arr1,arr2 As String
+    Dim Digits,ResStr As String
     
-    arr1=val.ToString()
-    arr2=""
-    Dim arr3 As String = "零壹贰叁肆伍陆柒捌玖拾"
+    Digits=val.ToString()
+    ResStr=""
+    Dim Numbers As String = "零壹贰叁肆伍陆柒捌玖拾"
 
     Dim c As Char
     Dim k As Integer 
-    For Each c In arr1
+    For Each c In Digits
         k = Integer.Parse(c)
-        arr2 = arr2 & arr3(k)
+        ResStr = ResStr & Numbers(k)
     Next
-    Return arr2
+    Return ResStr
 
     End Function
     
     Public Function CLNUM(ByVal val As Integer) As String
-    Dim arr1,arr2 As String
+    Dim Digits,ResStr As String
     
-    arr1=val.ToString()
-    arr2=""
-    Dim arr3 As String = "零一二三四五六七八九十"
+    Digits=val.ToString()
+    ResStr=""
+    Dim Numbers As String = "零一二三四五六七八九十"
 
     Dim c As Char
     Dim k As Integer 
-    For Each c In arr1
+    For Each c In Digits
         k = Integer.Parse(c)
-        arr2 = arr2 & arr3(k)
+        ResStr = ResStr & Numbers(k)
     Next
-    Return arr2 
+    Return ResStr 
     End Function
     '计算两个日期相隔的年数，月数，天数
     '日期比较
@@ -1181,12 +1181,12 @@ End Function
     ''' </summary>
     Public Sub HandleMemoText_Changed(sender As Object, e As EventArgs)
         If Forms("备忘录管理").Opened Then
-            Dim tb As Foxtable.WinForm.TabControl = CType(Forms("备忘录管理").Controls("备忘录页面"),Foxtable.WinForm.TabControl)
+            Dim tb As Foxtable.WinForm.TabControl = Forms("备忘录管理").Controls("备忘录页面")
             Dim cHost As RichTextBox
             If tb.SelectedIndex = 0 Then
-                cHost = CType(Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                cHost = Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                cHost = CType(Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                cHost = Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
             ' Only a focused box writes back, so text set while the box is not focused leaves the
             ' record alone.
@@ -1199,7 +1199,7 @@ End Function
                     Tables("备忘录").Current("备忘录文本内容") = cHost.Text
                 End If
                 
-                Dim btnApply As Foxtable.WinForm.Button = CType(Forms("备忘录管理").Controls("按钮可用"), Foxtable.WinForm.Button)
+                Dim btnApply As Foxtable.WinForm.Button = Forms("备忘录管理").Controls("按钮可用")
                 btnApply.PerformClick()
             End If
 
@@ -1209,15 +1209,15 @@ End Function
     Public Sub HandleMemoText_Enter(sender As Object, e As EventArgs)
         If Forms("备忘录管理").Opened Then
             ' Runs the code behind Btn_字体样式 on each entry, and on each key release below.
-            Dim btnApply As Foxtable.WinForm.Button = CType(Forms("备忘录管理").Controls("Btn_字体样式"), Foxtable.WinForm.Button)
-            btnApply.PerformClick()
+            Dim btnFontStyle As Foxtable.WinForm.Button = Forms("备忘录管理").Controls("Btn_字体样式")
+            btnFontStyle.PerformClick()
         End If
     End Sub
 
     Public Sub HandleMemoText_KeyUp(sender As Object, e As Windows.Forms.KeyEventArgs)
         If Forms("备忘录管理").Opened Then
-            Dim btnApply As Foxtable.WinForm.Button = CType(Forms("备忘录管理").Controls("Btn_字体样式"), Foxtable.WinForm.Button)
-            btnApply.PerformClick()
+            Dim btnFontStyle As Foxtable.WinForm.Button = Forms("备忘录管理").Controls("Btn_字体样式")
+            btnFontStyle.PerformClick()
         End If
 
     End Sub
@@ -1253,25 +1253,25 @@ End Function
             ' The menu items below are looked up by name, so they are read only once 文本框菜单 is
             ' found.
             If Not bHas Then Exit Sub
-            Dim mCopy As Foxtable.RibbonMenu.ContextCommand = CType(ContextMenus("文本框菜单").Items("复制"), Foxtable.RibbonMenu.ContextCommand)
-            Dim mPast As Foxtable.RibbonMenu.ContextCommand = CType(ContextMenus("文本框菜单").Items("粘贴"), Foxtable.RibbonMenu.ContextCommand)
-            Dim mCut As Foxtable.RibbonMenu.ContextCommand = CType(ContextMenus("文本框菜单").Items("剪切"), Foxtable.RibbonMenu.ContextCommand)
-            Dim mUnDo As Foxtable.RibbonMenu.ContextCommand = CType(ContextMenus("文本框菜单").Items("撤销"), Foxtable.RibbonMenu.ContextCommand)
-            Dim tb As Foxtable.WinForm.TabControl = CType(Forms("备忘录管理").Controls("备忘录页面"),Foxtable.WinForm.TabControl)
+            Dim mCopy As Foxtable.RibbonMenu.ContextCommand = ContextMenus("文本框菜单").Items("复制")
+            Dim mPaste As Foxtable.RibbonMenu.ContextCommand = ContextMenus("文本框菜单").Items("粘贴")
+            Dim mCut As Foxtable.RibbonMenu.ContextCommand = ContextMenus("文本框菜单").Items("剪切")
+            Dim mUnDo As Foxtable.RibbonMenu.ContextCommand = ContextMenus("文本框菜单").Items("撤销")
+            Dim tb As Foxtable.WinForm.TabControl = Forms("备忘录管理").Controls("备忘录页面")
             Dim cHost As RichTextBox
             If tb.SelectedIndex = 0 Then
-                cHost = CType(Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText"), RichTextBox)
+                cHost = Forms("备忘录管理").Controls("SplitWinMemo").Panel1.BaseControl.Controls("MemoListText")
             Else
-                cHost = CType(Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText"), RichTextBox)
+                cHost = Forms("备忘录管理").Controls("PanelMemo").BaseControl.Controls("MemoText")
             End If
 
             '设置菜单可用性
             If Clipboard.GetText() > "" Then
                 ' Menu states are recomputed on every right click from the clipboard, the
                 ' selection and the undo buffer.
-                mPast.Enabled = True
+                mPaste.Enabled = True
             Else
-                mPast.Enabled = False
+                mPaste.Enabled = False
             End If
             If cHost.SelectionLength > 0 Then  
                 mCopy.Enabled = True
@@ -1287,9 +1287,9 @@ End Function
             End If
             '显示右键菜单
             If tb.SelectedIndex = 0  Then
-                ContextMenus("文本框菜单").Show(CType(Forms("备忘录管理").Controls("SplitWinMemo").Panel1, Foxtable.WinForm.Control), e.X, e.Y)
+                ContextMenus("文本框菜单").Show(Forms("备忘录管理").Controls("SplitWinMemo").Panel1, e.X, e.Y)
             Else
-                ContextMenus("文本框菜单").Show(CType(Forms("备忘录管理").Controls("PanelMemo"), Foxtable.WinForm.Control), e.X, e.Y)
+                ContextMenus("文本框菜单").Show(Forms("备忘录管理").Controls("PanelMemo"), e.X, e.Y)
             End If
 
         End If
