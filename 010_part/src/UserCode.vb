@@ -404,7 +404,6 @@ Public Module UserCode
 	Public  Function CCDate(dt As DateTime)
 	    '定义字符数组
 	    Dim Numbers As String = "零壹贰叁肆伍陆柒捌玖拾"
-	    Dim Chars() As Char
 	    Dim Txt1 As String
 	    Dim Txt2,txt3,txt4 As String		    '定义字符型变量
 	    '定义整型变量
