@@ -164,9 +164,9 @@ g.Styles.EmptyArea.BackColor = Color.White
 '''Event: Click
 '''Arguments: Form 当前窗体, Sender 事件源
 '''</remarks>
-    Dim g_基表 As String = "货币类型"
+    Dim 基表 As String = "货币类型"
     ' Discards the table's pending changes, including a row started by the add handler.
-    OO_00oOO.DataTables(g_基表).RejectChanges()
+    OO_00oOO.DataTables(基表).RejectChanges()
     e.Form.Controls("Btn_增加").Visible = True
     e.Form.Controls("Btn_修改").Visible = True
     e.Form.Controls("Btn_删除").Visible = True
@@ -181,7 +181,7 @@ g.Styles.EmptyArea.BackColor = Color.White
     e.Form.Controls("Txt_更新时间").Enabled = False
 
     ' Editing is turned off again, matching the add handler, which turns it on.
-    OO_00oOO.Tables(g_基表).AllowEdit = False
+    OO_00oOO.Tables(基表).AllowEdit = False
 
     e.Form.Controls("Tbl_货币类型").Enabled = True
     e.Form.Controls("Tbl_货币类型").Select()
@@ -203,16 +203,16 @@ g.Styles.EmptyArea.BackColor = Color.White
 '''Event: Click
 '''Arguments: Form 当前窗体, Sender 事件源
 '''</remarks>
-    Dim g_基表 As String = "货币类型"
-    OO_00oOO.Tables(g_基表).AllowEdit = True
+    Dim 基表 As String = "货币类型"
+    OO_00oOO.Tables(基表).AllowEdit = True
         ' Must stay paired with ResumeRedraw at the end of this handler. Any exit added between
         ' the two has to resume redraw as well.
-        OO_00oOO.Tables(g_基表).StopRedraw()
+        OO_00oOO.Tables(基表).StopRedraw()
 
     ' The grid stays disabled while the new row is being filled in. Cancel enables it again.
     e.Form.Controls("Tbl_货币类型").Enabled = False
     Dim r As Foxtable.Row
-    r = OO_00oOO.Tables(g_基表).AddNew()
+    r = OO_00oOO.Tables(基表).AddNew()
     ' Only the creation time is stamped here. The update-time box is cleared below.
     r("创建时间") = Date.Now
     e.Form.Controls("Btn_增加").Visible = False
@@ -233,7 +233,7 @@ g.Styles.EmptyArea.BackColor = Color.White
     e.Form.Controls("Txt_货币名称").Select()
     ' Edit-mode flag: this handler sets 1 and the family-member handler sets 2.
     OO_00oOO.Vars.Var("g_EditFlag") = 1
-        OO_00oOO.Tables(g_基表).ResumeRedraw()
+        OO_00oOO.Tables(基表).ResumeRedraw()
 
   End Sub
 #End Region
@@ -369,15 +369,15 @@ g.Styles.EmptyArea.BackColor = Color.White
 '''Event: Click
 '''Arguments: Form 当前窗体, Sender 事件源
 '''</remarks>
-Dim Tal As Foxtable.Table = e.Form.Controls("TblImport").Table
-        Dim g_sFile As String, g_sType As String
-        g_sFile = e.Form.Controls("Txt_导入文件").Value
-        g_sType = e.Form.Controls("Comb_表单").Value
+Dim TblImport As Foxtable.Table = e.Form.Controls("TblImport").Table
+        Dim sFile As String, sType As String
+        sFile = e.Form.Controls("Txt_导入文件").Value
+        sType = e.Form.Controls("Comb_表单").Value
         ' Both a file and a form type are required. Otherwise no row is added.
-        If g_sFile = "" OrElse g_sType = "" Then
+        If sFile = "" OrElse sType = "" Then
             Exit Sub
         End If
-        Tal.AddNew()
+        TblImport.AddNew()
     End Sub
 #End Region
 
@@ -394,13 +394,13 @@ Dim Tal As Foxtable.Table = e.Form.Controls("TblImport").Table
 '''Event: Click
 '''Arguments: Form 当前窗体, Sender 事件源
 '''</remarks>
-    Dim g_基表 As String = "家庭成员"
+    Dim 基表 As String = "家庭成员"
 
     Dim r As Foxtable.Row
-    r = OO_00oOO.Tables(g_基表).Current
+    r = OO_00oOO.Tables(基表).Current
     ' Without a current row, nothing is switched into edit mode.
     If r Is Nothing Then Return
-    OO_00oOO.Tables(g_基表).AllowEdit = True
+    OO_00oOO.Tables(基表).AllowEdit = True
 
     e.Form.Controls("Tbl_家庭成员").Enabled = False
     e.Form.Controls("Txt_家庭成员").Enabled = True
